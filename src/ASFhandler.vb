@@ -124,7 +124,7 @@ Public Class ASFhandler
         strCommand &= " -details -y"
 
         '-- Handle advanced properties
-        If Me.Advanced("FrameAccurate") = "True" Then
+        If Me.Options("FrameAccurate") = "True" Then
             strCommand &= " -rkf"
         End If
 
@@ -148,7 +148,7 @@ Public Class ASFhandler
         strCommand &= " -o """ & mOutFile & """ -cvb -y -details"
 
         '-- Handle advanced properties
-        If Me.Advanced("ForceJoin") = "True" Then
+        If Me.Options("ForceJoin") = "True" Then
             strCommand &= " -breakvideo"
         End If
 

@@ -28,6 +28,18 @@ Public MustInherit Class AbstractMediaHandler
 
     WithEvents ProcessCaller As ProcessCaller
 
+    ''' <summary>
+    ''' The converter's output and error lines go to the parent form's trace.
+    ''' </summary>
+    Protected Sub New(ByVal Parent As frmMain, ByVal InputFile As String, Optional ByVal IsAudio As Boolean = False)
+        mParent = Parent
+        mInFile = InputFile
+        mIsAudio = IsAudio
+        mOptions = New Collections.Specialized.NameValueCollection
+        ProcessCaller = New ProcessCaller(Parent)
+        AddHandler ProcessCaller.DataReceived, AddressOf Parent.MessageRecd
+    End Sub
+
     Public Property InputFile() As String
         Get
             Return mInFile
@@ -51,7 +63,7 @@ Public MustInherit Class AbstractMediaHandler
     Friend MustOverride Sub ShowInfo()
     Friend MustOverride Sub ShowInfo(ByVal Filenames As String())
 
-    Public Property Options(ByVal Key As String) As String
+    Default Public Property Options(ByVal Key As String) As String
         Get
             If mOptions.Item(Key) Is Nothing Then
                 Return ""

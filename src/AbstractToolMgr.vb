@@ -68,8 +68,8 @@ Public MustInherit Class AbstractToolMgr
                 NewTool.DisplayName = .SelectSingleNode("DisplayName").InnerText
                 NewTool.Desc = .SelectSingleNode("Desc").InnerText
                 NewTool.Path.Value = .SelectSingleNode("Path").InnerText
-                NewTool.Path.Name = .SelectSingleNode("Path").Attributes.Item("Name").InnerText
-                NewTool.Path.Required = .SelectSingleNode("Path").Attributes.Item("Reqd").InnerText = "yes"
+                NewTool.Path.Name = .SelectSingleNode("Path").Attributes("Name").InnerText
+                NewTool.Path.Required = .SelectSingleNode("Path").Attributes("Reqd").InnerText = "yes"
                 NewTool.URL = .SelectSingleNode("URL").InnerText
                 NewTool.Filter = .SelectSingleNode("Filter").InnerText
                 NewTool.Extensions = .SelectSingleNode("Extensions").InnerText

@@ -8,6 +8,9 @@ Imports System.IO
 Public Class FLVhandler
     Inherits AbstractMediaHandler
 
+    Private mKeyFrames() As Double  ' keyframe times in seconds, from flvtool2's metadata
+    Private mInfo As String         ' the metadata that flvtool2 printed
+
     Public Sub New(ByRef Parent As frmMain, ByVal InputFile As String)
         MyBase.New(Parent, InputFile, False)
 

@@ -641,7 +641,7 @@ Partial Public Class frmMain
 
         With dlgOpenFile
 
-            sts = mStdToolMgr.FilterString(True)
+            sts = mStdToolMgr.ValidExtenstions(True)
 
             ' Turns a list like ".avi|.mpg" into "*.avi;*.mpg" for a single filter entry.
             sts = Microsoft.VisualBasic.Replace(sts, ".", "*.")

@@ -256,8 +256,8 @@ Partial Public Class frmMain
 
 	Private Sub UpdateHandlerOptions()
 		If mHandler Is Nothing Then Exit Sub
-		mHandler.Item("FrameAccurate") = CStr(chkFrameAccurate.Checked)
-		mHandler.Item("ForceJoin") = CStr(chkForceJoin.Checked)
+		mHandler.Options("FrameAccurate") = CStr(chkFrameAccurate.Checked)
+		mHandler.Options("ForceJoin") = CStr(chkForceJoin.Checked)
 	End Sub
 
 	Private Function StripExtention(ByVal Filename As String) As String
