@@ -29,7 +29,7 @@ Public Class cOpenFileDialogExt
                 SendMessage(View, WM_COMMAND, New IntPtr(ThumbnailView), IntPtr.Zero)
                 mWatch.Enabled = False
             End If
-        Catch ex As DllNotFoundException
+        Catch ex As TypeLoadException
             mWatch.Enabled = False
         End Try
     End Sub

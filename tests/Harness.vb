@@ -1,0 +1,254 @@
+Imports System.Reflection
+Imports System.Runtime.ExceptionServices
+Imports System.Threading
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' What the tests share: one thread that does all the window work, as the program's own thread
+''' does, with the program's folder as the working folder and ComSpec naming the command
+''' interpreter there; media that ffmpeg makes; and a stand-in for the desktop's opener
+''' (xdg-open) that notes what the program asks it to open.
+''' </summary>
+Module Harness
+    Public ReadOnly Folder As String = AppDomain.CurrentDomain.BaseDirectory
+    Public ReadOnly Work As String = Path.Combine(Path.GetTempPath(), "EditorTests" & Process.GetCurrentProcess().Id)
+    Public ReadOnly Opened As String = Path.Combine(Work, "opened.txt")
+    Private ReadOnly Jobs As New Concurrent.BlockingCollection(Of Action)
+    Private ReadOnly Worker As Thread = StartWorker()
+
+    Private Function StartWorker() As Thread
+        Directory.CreateDirectory(Work)
+        Environment.CurrentDirectory = Folder
+        Environment.SetEnvironmentVariable("ComSpec", Path.Combine(Folder, "cmd"))
+        Dim Opener As String = Path.Combine(Work, "xdg-open")
+        File.WriteAllText(Opener, "#!/bin/sh" & vbLf & "echo ""$1"" >> """ & Opened & """" & vbLf)
+        Process.Start("chmod", "+x " & Opener).WaitForExit()
+        Environment.SetEnvironmentVariable("PATH", Work & ":" & Folder & ":" & Environment.GetEnvironmentVariable("PATH"))
+        Dim UiThread As New Thread(Sub()
+                                       For Each Job As Action In Jobs.GetConsumingEnumerable()
+                                           Job()
+                                       Next
+                                   End Sub)
+        UiThread.IsBackground = True
+        UiThread.SetApartmentState(ApartmentState.STA)
+        UiThread.Start()
+        Return UiThread
+    End Function
+
+    ''' <summary>
+    ''' Runs Test on the window thread and passes on what it throws.
+    ''' </summary>
+    Sub Run(ByVal Test As Action)
+        Dim Failure As ExceptionDispatchInfo = Nothing
+        Using Done As New ManualResetEventSlim
+            Jobs.Add(Sub()
+                         Try
+                             Test()
+                         Catch ex As Exception
+                             Failure = ExceptionDispatchInfo.Capture(ex)
+                         Finally
+                             Done.Set()
+                         End Try
+                     End Sub)
+            Done.Wait()
+        End Using
+        If Failure IsNot Nothing Then Failure.Throw()
+    End Sub
+
+    ''' <summary>
+    ''' The main window as Sub Main makes it, shown; with no settings kept unless asked.
+    ''' </summary>
+    Function Start(Optional ByVal KeepSettings As Boolean = False) As Editor.frmMain
+        If Not KeepSettings Then
+            File.Delete(Path.Combine(Folder, "Settings.xml"))
+            Editor.Main.gSettings = New Editor.Settings(Path.Combine(Folder, "Settings.xml"))
+            Editor.Main.mTranslator.Language = "English"
+        End If
+        Dim Form As New Editor.frmMain()
+        Form.Show()
+        Pump()
+        Return Form
+    End Function
+
+    ''' <summary>
+    ''' Opens a media file as File > Open does and waits until it plays.
+    ''' </summary>
+    Sub Load(ByVal Form As Editor.frmMain, ByVal Media As String)
+        Using New Dialogs(Media)
+            Form.mnuOpen.PerformClick()
+        End Using
+        WaitFor(Function() Field(Of Boolean)(Form, "mFileLoaded"), "the file to load")
+    End Sub
+
+    ''' <summary>
+    ''' Closes the window, dropping changed selections unasked.
+    ''' </summary>
+    Sub Quit(ByVal Form As Editor.frmMain)
+        SetField(Form, "mSelsDirty", False)
+        Form.Close()
+        Form.Dispose()
+    End Sub
+
+    Sub Pump(Optional ByVal Milliseconds As Integer = 100)
+        Dim Until As Date = Now.AddMilliseconds(Milliseconds)
+        Do
+            Application.DoEvents()
+            Thread.Sleep(10)
+        Loop While Now < Until
+    End Sub
+
+    Sub WaitFor(ByVal Condition As Func(Of Boolean), ByVal What As String, Optional ByVal Seconds As Double = 20)
+        Dim Until As Date = Now.AddSeconds(Seconds)
+        While Not Condition()
+            If Now > Until Then Throw New TimeoutException("Waited in vain for " & What)
+            Application.DoEvents()
+            Thread.Sleep(10)
+        End While
+    End Sub
+
+    Function Field(Of T)(ByVal Target As Object, ByVal Name As String) As T
+        Return CType(Target.GetType().GetField(Name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Target), T)
+    End Function
+
+    Sub SetField(ByVal Target As Object, ByVal Name As String, ByVal Value As Object)
+        Target.GetType().GetField(Name, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(Target, Value)
+    End Sub
+
+    Function Invoke(ByVal Target As Object, ByVal Name As String, ParamArray Args() As Object) As Object
+        Return Target.GetType().GetMethod(Name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).Invoke(Target, Args)
+    End Function
+
+    ''' <summary>
+    ''' Presses and lets go of a key on a control, as the keyboard does.
+    ''' </summary>
+    Sub Press(ByVal Target As Control, ByVal Key As Keys)
+        Invoke(Target, "OnKeyDown", New KeyEventArgs(Key))
+        Invoke(Target, "OnKeyUp", New KeyEventArgs(Key))
+    End Sub
+
+    Sub ClickButton(ByVal Bar As ToolBar, ByVal Button As ToolBarButton)
+        Invoke(Bar, "OnButtonClick", New ToolBarButtonClickEventArgs(Button))
+    End Sub
+
+    ''' <summary>
+    ''' The rows of the selected parts as "start-end".
+    ''' </summary>
+    Function Rows(ByVal Form As Editor.frmMain) As String
+        Return String.Join(" ", From Row As ListViewItem In Form.lvPositions.Items Select Row.Text & "-" & If(Row.SubItems.Count > 1, Row.SubItems(1).Text, ""))
+    End Function
+
+    Sub AddRow(ByVal Form As Editor.frmMain, ByVal Start As String, ByVal Finish As String)
+        Form.lvPositions.Items.Add(Start).SubItems.Add(Finish)
+    End Sub
+
+    ''' <summary>
+    ''' A new empty folder for one test's files.
+    ''' </summary>
+    Function NewFolder(ByVal Name As String) As String
+        Dim Made As String = Path.Combine(Work, Name)
+        If Directory.Exists(Made) Then Directory.Delete(Made, True)
+        Directory.CreateDirectory(Made)
+        Return Made
+    End Function
+
+    Function Tool(ByVal Program As String, ByVal Arguments As String) As String
+        Dim Info As New ProcessStartInfo(Program, Arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using P As Process = Process.Start(Info)
+            Dim Output As String = P.StandardOutput.ReadToEnd()
+            P.WaitForExit()
+            Return Output.Trim()
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' A media file that ffmpeg makes once: 60 s of a test picture (160x120, 25 frames a second)
+    ''' and a tone, or only the tone for .mp3 and .wma.
+    ''' </summary>
+    Function Clip(ByVal Extension As String, Optional ByVal Seconds As Integer = 60, Optional ByVal Name As String = "clip") As String
+        Dim Made As String = Path.Combine(Work, Name & Extension)
+        If File.Exists(Made) Then Return Made
+        Dim Codecs As String = ""
+        Select Case Extension
+            Case ".wmv" : Codecs = "-c:v wmv2 -c:a wmav2"
+            Case ".mpg" : Codecs = "-c:v mpeg1video -c:a mp2"
+            Case ".flv" : Codecs = "-c:v flv1 -c:a libmp3lame -ar 44100"
+            Case ".rm" : Codecs = "-c:v rv10 -c:a ac3"
+            Case ".wma" : Codecs = "-vn -c:a wmav2"
+            Case ".mp3" : Codecs = "-vn"
+        End Select
+        Tool("ffmpeg", "-v error -y -f lavfi -i testsrc=size=160x120:rate=25 -f lavfi -i sine=frequency=440:sample_rate=44100 -t " & Seconds & " " & Codecs & " """ & Made & """")
+        Return Made
+    End Function
+
+    ''' <summary>
+    ''' The play time of a media file in seconds, from its frames where it has a picture (mpgtx
+    ''' keeps the time stamps of the parts it copies).
+    ''' </summary>
+    Function Length(ByVal Media As String) As Double
+        Dim Frames As String = Tool("ffprobe", "-v error -select_streams v:0 -count_packets -show_entries stream=nb_read_packets -of csv=p=0 """ & Media & """")
+        If Frames <> "" Then Return CDbl(Frames) / 25
+        Return Val(Tool("ffprobe", "-v error -show_entries format=duration -of csv=p=0 """ & Media & """"))
+    End Function
+End Module
+
+''' <summary>
+''' Answers, in turn, the dialogs that the program opens while this lives: a file dialog gets
+''' the file name given, a message box the button given ("Yes", "No", "OK", "Cancel"); with no
+''' answer left, Cancel. Told holds what each dialog said.
+''' </summary>
+Class Dialogs
+    Implements IDisposable
+
+    Private WithEvents Clock As New System.Windows.Forms.Timer With {.Interval = 50}
+    Private ReadOnly Replies As New Queue(Of String)
+    Public ReadOnly Told As New List(Of String)
+
+    Sub New(ParamArray Replies() As String)
+        For Each Reply As String In Replies
+            Me.Replies.Enqueue(Reply)
+        Next
+        Clock.Start()
+    End Sub
+
+    Private Sub Clock_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Clock.Tick
+        For Each Shown As Form In Application.OpenForms.Cast(Of Form).ToArray()
+            If Shown.Modal AndAlso Shown.Visible Then
+                Answer(Shown)
+                Exit Sub
+            End If
+        Next
+    End Sub
+
+    Private Sub Answer(ByVal Dialog As Form)
+        Dim Reply As String = If(Replies.Count > 0, Replies.Dequeue(), "Cancel")
+        Dim Buttons As List(Of Button) = Controls(Of Button)(Dialog)
+        Dim Message As FieldInfo = Dialog.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+        If Message IsNot Nothing Then
+            Told.Add(CStr(Message.GetValue(Dialog)))
+        Else
+            Told.Add(Dialog.Text)
+            If Reply <> "Cancel" Then
+                Controls(Of ComboBox)(Dialog).First(Function(Box) Box.GetType() Is GetType(ComboBox) AndAlso Box.DropDownStyle = ComboBoxStyle.DropDown).Text = Reply
+                Reply = If(Buttons.Any(Function(b) b.Text.Contains("Save")), "Save", "Open")
+            End If
+        End If
+        Dim Chosen As Button = Buttons.FirstOrDefault(Function(b) b.Text.Replace("&", "") = Reply)
+        If Chosen Is Nothing Then Chosen = Buttons.First()
+        Chosen.PerformClick()
+    End Sub
+
+    Private Shared Function Controls(Of T As Control)(ByVal Parent As Control) As List(Of T)
+        Dim Found As New List(Of T)
+        For Each Child As Control In Parent.Controls
+            If TypeOf Child Is T Then Found.Add(CType(Child, T))
+            Found.AddRange(Controls(Of T)(Child))
+        Next
+        Return Found
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Clock.Stop()
+        Clock.Dispose()
+    End Sub
+End Class
