@@ -142,7 +142,7 @@ Namespace AxWMPLib
                 If value Then
                     Dim Home As Control = Parent
                     mHomeIndex = Home.Controls.GetChildIndex(Me)
-                    mFullScreen = New Form With {.FormBorderStyle = FormBorderStyle.None, .WindowState = FormWindowState.Maximized, .Tag = Home, .ShowInTaskbar = False}
+                    mFullScreen = New Form With {.FormBorderStyle = FormBorderStyle.None, .StartPosition = FormStartPosition.Manual, .Bounds = Screen.FromControl(Home).Bounds, .Tag = Home, .ShowInTaskbar = False}
                     mFullScreen.Controls.Add(Me)
                     mFullScreen.Show()
                 Else
@@ -180,8 +180,11 @@ Namespace AxWMPLib
             SetPlayState(WMPPlayState.wmppsPlaying)
         End Sub
 
+        ''' <summary>
+        ''' Pauses play; a stopped player stays stopped.
+        ''' </summary>
         Friend Sub Pause()
-            If mOpenState <> WMPOpenState.wmposMediaOpen Then Exit Sub
+            If mPlayState <> WMPPlayState.wmppsPlaying AndAlso mPlayState <> WMPPlayState.wmppsPaused Then Exit Sub
             mStart = Position
             mClock.Reset()
             SetPlayState(WMPPlayState.wmppsPaused)
