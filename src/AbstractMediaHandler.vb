@@ -284,7 +284,7 @@ Public MustInherit Class AbstractMediaHandler
     ''' </summary>
     Public Function StripPath(ByVal Filename As String) As String
         Dim intPos As Integer
-        intPos = InStrRev(Filename, "\")
+        intPos = Math.Max(InStrRev(Filename, "\"), InStrRev(Filename, "/"))
         If intPos > 0 Then
             Return Filename.Substring(intPos)
         Else
@@ -299,7 +299,7 @@ Public MustInherit Class AbstractMediaHandler
     Protected Function AddDefaultPathIfNeeded(ByVal Filename As String) As String
         Dim strDefault As String
 
-        If InStr(Filename, "\") = 0 Then
+        If InStr(Filename, "\") = 0 AndAlso InStr(Filename, "/") = 0 Then
             strDefault = GetDefaultDir()
             If Not (strDefault Is Nothing) Then
                 Return strDefault & Filename

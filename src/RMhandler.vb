@@ -16,7 +16,9 @@ Public Class RMhandler
     Sub New(ByRef Parent As frmMain, ByVal InputFile As String)
         MyBase.New(Parent, InputFile, False)
 
-        mCutterPath = "C:\Program Files\Real\RealProducer Basic 11\"
+        ' rmeditor's folder, from its path in the tools list (Add Tools tab).
+        Dim Tool As String = mParent.ToolPath("rmeditor")
+        mCutterPath = Tool.Substring(0, Tool.LastIndexOfAny(New Char() {"\"c, "/"c}) + 1)
         mConverter = "rmeditor"
     End Sub
 

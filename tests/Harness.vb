@@ -11,13 +11,16 @@ Imports System.Threading
 ''' (xdg-open) that notes what the program asks it to open.
 ''' </summary>
 Module Harness
-    Public ReadOnly Folder As String = AppDomain.CurrentDomain.BaseDirectory
+    Public ReadOnly Folder As String = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c) & "/"
     Public ReadOnly Work As String = Path.Combine(Path.GetTempPath(), "EditorTests" & Process.GetCurrentProcess().Id)
     Public ReadOnly Opened As String = Path.Combine(Work, "opened.txt")
     Private ReadOnly Jobs As New Concurrent.BlockingCollection(Of Action)
     Private ReadOnly Worker As Thread = StartWorker()
 
     Private Function StartWorker() As Thread
+        ' The program's folder ends with a separator, as it does when the program runs by itself.
+        Dim Setup As AppDomainSetup = CType(GetType(AppDomain).GetMethod("get_SetupInformationNoCopy", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(AppDomain.CurrentDomain, Nothing), AppDomainSetup)
+        Setup.ApplicationBase = Folder
         Directory.CreateDirectory(Work)
         Environment.CurrentDirectory = Folder
         Environment.SetEnvironmentVariable("ComSpec", Path.Combine(Folder, "cmd"))
@@ -57,9 +60,30 @@ Module Harness
     End Sub
 
     ''' <summary>
+    ''' Closes a dialog that no test answers within five seconds, so that a test fails instead of
+    ''' waiting for ever; Quit reports it.
+    ''' </summary>
+    Private WithEvents Watchdog As Windows.Forms.Timer
+    Private Unanswered As String
+    Private Sleeping As Integer
+
+    Private Sub Watchdog_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Watchdog.Tick
+        Dim Shown As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(Open) Open.Modal AndAlso Open.Visible)
+        Sleeping = If(Shown Is Nothing, 0, Sleeping + 1)
+        If Sleeping < 5 Then Exit Sub
+        Unanswered = Shown.Text
+        Shown.Close()
+    End Sub
+
+    ''' <summary>
     ''' The main window as Sub Main makes it, shown; with no settings kept unless asked.
     ''' </summary>
     Function Start(Optional ByVal KeepSettings As Boolean = False) As Editor.frmMain
+        If Watchdog Is Nothing Then
+            Watchdog = New Windows.Forms.Timer With {.Interval = 1000}
+            Watchdog.Start()
+        End If
+        Unanswered = Nothing
         If Not KeepSettings Then
             File.Delete(Path.Combine(Folder, "Settings.xml"))
             Editor.Main.gSettings = New Editor.Settings(Path.Combine(Folder, "Settings.xml"))
@@ -88,6 +112,7 @@ Module Harness
         SetField(Form, "mSelsDirty", False)
         Form.Close()
         Form.Dispose()
+        Assert.Null(Unanswered)
     End Sub
 
     Sub Pump(Optional ByVal Milliseconds As Integer = 100)
@@ -162,7 +187,7 @@ Module Harness
     End Function
 
     ''' <summary>
-    ''' A media file that ffmpeg makes once: 60 s of a test picture (160x120, 25 frames a second)
+    ''' A media file that ffmpeg makes once: 60 s of a test picture (176x144, 25 frames a second)
     ''' and a tone, or only the tone for .mp3 and .wma.
     ''' </summary>
     Function Clip(ByVal Extension As String, Optional ByVal Seconds As Integer = 60, Optional ByVal Name As String = "clip") As String
@@ -175,9 +200,9 @@ Module Harness
             Case ".flv" : Codecs = "-c:v flv1 -c:a libmp3lame -ar 44100"
             Case ".rm" : Codecs = "-c:v rv10 -c:a ac3"
             Case ".wma" : Codecs = "-vn -c:a wmav2"
-            Case ".mp3" : Codecs = "-vn"
+            Case ".mp3" : Codecs = "-vn -b:a 128k"
         End Select
-        Tool("ffmpeg", "-v error -y -f lavfi -i testsrc=size=160x120:rate=25 -f lavfi -i sine=frequency=440:sample_rate=44100 -t " & Seconds & " " & Codecs & " """ & Made & """")
+        Tool("ffmpeg", "-v error -y -f lavfi -i testsrc=size=176x144:rate=25 -f lavfi -i sine=frequency=440:sample_rate=44100 -t " & Seconds & " " & Codecs & " """ & Made & """")
         Return Made
     End Function
 

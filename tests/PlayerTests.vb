@@ -296,7 +296,7 @@ Public Class PlayerTests
                 Form.lvPositions.Items.Clear()
                 Form.lvPositions.Items.Add("00:50.000")
                 Assert.True(CBool(Invoke(Form, "FinishTheList")))
-                Assert.StartsWith("00:50.000-01:00.0", Rows(Form))
+                Assert.Equal(Form.mPlayer.currentMedia.duration, CDbl(Invoke(Form, "MinToSec", Form.lvPositions.Items(0).SubItems(1).Text)), 2)
                 Form.lvPositions.Items.Add("01:05.000")
                 Assert.False(CBool(Invoke(Form, "FinishTheList")))
                 Quit(Form)
