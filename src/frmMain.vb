@@ -874,9 +874,17 @@ Partial Public Class frmMain
         Return New Uri(New Uri(AppDomain.CurrentDomain.BaseDirectory), Setting).AbsoluteUri
     End Function
 
+    ''' <summary>
+    ''' Opens a file or an address with the program that the desktop has for it: the shell on
+    ''' Windows, xdg-open elsewhere.
+    ''' </summary>
     Private Sub OpenAddress(ByVal Target As String)
         Try
-            Process.Start(Target)
+            If Environment.OSVersion.Platform = PlatformID.Unix Then
+                Process.Start(New ProcessStartInfo("xdg-open", """" & Target & """") With {.UseShellExecute = False})
+            Else
+                Process.Start(Target)
+            End If
         Catch ex As Exception
             MsgBox("Could not open " & Target & ": " & ex.Message, MsgBoxStyle.Exclamation)
         End Try

@@ -21,6 +21,12 @@ Module Harness
         ' The program's folder ends with a separator, as it does when the program runs by itself.
         Dim Setup As AppDomainSetup = CType(GetType(AppDomain).GetMethod("get_SetupInformationNoCopy", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(AppDomain.CurrentDomain, Nothing), AppDomainSetup)
         Setup.ApplicationBase = Folder
+        ' Mono gives the program's settings only to the program itself: the tests read them from
+        ' its configuration (EditorTests.dll.config is Editor.exe.config).
+        Dim Section As Configuration.ClientSettingsSection = CType(Configuration.ConfigurationManager.GetSection("applicationSettings/Editor.My.MySettings"), Configuration.ClientSettingsSection)
+        For Each Setting As Configuration.SettingElement In Section.Settings
+            Editor.My.MySettings.Default(Setting.Name) = Setting.Value.ValueXml.InnerText
+        Next
         Directory.CreateDirectory(Work)
         Environment.CurrentDirectory = Folder
         Environment.SetEnvironmentVariable("ComSpec", Path.Combine(Folder, "cmd"))
@@ -76,7 +82,8 @@ Module Harness
     End Sub
 
     ''' <summary>
-    ''' The main window as Sub Main makes it, shown; with no settings kept unless asked.
+    ''' The main window as Sub Main makes it, shown: a new run, with no settings kept from earlier
+    ''' runs unless asked.
     ''' </summary>
     Function Start(Optional ByVal KeepSettings As Boolean = False) As Editor.frmMain
         If Watchdog Is Nothing Then
@@ -84,11 +91,9 @@ Module Harness
             Watchdog.Start()
         End If
         Unanswered = Nothing
-        If Not KeepSettings Then
-            File.Delete(Path.Combine(Folder, "Settings.xml"))
-            Editor.Main.gSettings = New Editor.Settings(Path.Combine(Folder, "Settings.xml"))
-            Editor.Main.mTranslator.Language = "English"
-        End If
+        If Not KeepSettings Then File.Delete(Path.Combine(Folder, "Settings.xml"))
+        Editor.Main.gSettings = New Editor.Settings(Path.Combine(Folder, "Settings.xml"))
+        Editor.Main.mTranslator.Language = "English"
         Dim Form As New Editor.frmMain()
         Form.Show()
         Pump()
