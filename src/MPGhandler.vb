@@ -248,8 +248,9 @@ Public Class MPGhandler
 
         index = InStrRev(mParent.rtfTrace.Text, "Estimated Duration:")
         ' InStrRev gives a 1-based position, so index + 19 starts one character past the end
-        ' of the 19-character label; Val reads the leading number of the next 9 characters.
-        If index > 0 Then Return Val(mParent.rtfTrace.Text.Substring(index + 19, 9))
+        ' of the 19-character label; the next 9 characters hold the time as mpgtx prints it,
+        ' "mm:ss.ffs" or "ss.ffs", and each part is read with Val: "01:00.19s" gives 60.19.
+        If index > 0 Then Return mParent.rtfTrace.Text.Substring(index + 19, 9).Split(":"c).Aggregate(0.0, Function(Total, Part) Total * 60 + Val(Part))
 
         ' Sentinel larger than any real duration, so the minimum taken in Split keeps the
         ' caller's value.

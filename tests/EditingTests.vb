@@ -134,6 +134,19 @@ Public Class EditingTests
     End Sub
 
     <Fact>
+    Sub SplitsAnMpegOfOverAMinuteByTheDurationThatMpgtxEstimates()
+        Run(Sub()
+                Dim Form As frmMain = Prepared(".mpg", "splitmpg")
+                Form.mainTabs.SelectedTab = Form.tabSplit
+                Form.numSec.Value = 25
+                Form.cSplit.PerformClick()
+                Assert.Contains("[-00:25.00] [00:25.00-00:50.00] [00:50.00-]", Form.rtfTrace.Text)
+                Assert.Equal(3, Directory.GetFiles(Path.GetDirectoryName(Form.mPlayer.URL), "clip_part*").Length)
+                Quit(Form)
+            End Sub)
+    End Sub
+
+    <Fact>
     Sub SplitsAMovieIntoANumberOfPieces()
         Run(Sub()
                 Dim Form As frmMain = Prepared(".rm", "splitpieces")

@@ -205,7 +205,7 @@ Module Harness
             Case ".flv" : Codecs = "-c:v flv1 -c:a libmp3lame -ar 44100"
             Case ".rm" : Codecs = "-c:v rv10 -c:a ac3"
             Case ".wma" : Codecs = "-vn -c:a wmav2"
-            Case ".mp3" : Codecs = "-vn -b:a 128k"
+            Case ".mp3" : Codecs = "-vn -b:a 128k -write_xing 0"
         End Select
         Tool("ffmpeg", "-v error -y -f lavfi -i testsrc=size=176x144:rate=25 -f lavfi -i sine=frequency=440:sample_rate=44100 -t " & Seconds & " " & Codecs & " """ & Made & """")
         Return Made
