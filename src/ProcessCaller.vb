@@ -71,8 +71,11 @@ Namespace Global.AsyncOps
         End Function
 
         Private Sub Deliver(ByVal e As DataReceivedEventArgs)
-            RaiseEvent DataReceived(Me, e)
-            Interlocked.Decrement(mUndelivered)
+            Try
+                RaiseEvent DataReceived(Me, e)
+            Finally
+                Interlocked.Decrement(mUndelivered)
+            End Try
         End Sub
 
         ''' <summary>

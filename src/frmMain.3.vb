@@ -198,6 +198,9 @@ Partial Public Class frmMain
 
                     mPlayer_KeyUpEvent(mPlayer, kue)
 
+                    ' The start mark set for a new file is no change of the user's.
+                    mSelsDirty = False
+
                 Else
 
                     ' When mMaskFile is set, the existing segment list is kept and replayed

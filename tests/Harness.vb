@@ -45,23 +45,27 @@ Module Harness
         Return UiThread
     End Function
 
+    Private Stuck As Boolean
+
     ''' <summary>
-    ''' Runs Test on the window thread and passes on what it throws.
+    ''' Runs Test on the window thread and passes on what it throws. A test that has not ended in
+    ''' three minutes fails, and so do the tests after it, at once.
     ''' </summary>
     Sub Run(ByVal Test As Action)
+        If Stuck Then Throw New TimeoutException("An earlier test holds the window thread.")
         Dim Failure As ExceptionDispatchInfo = Nothing
-        Using Done As New ManualResetEventSlim
-            Jobs.Add(Sub()
-                         Try
-                             Test()
-                         Catch ex As Exception
-                             Failure = ExceptionDispatchInfo.Capture(ex)
-                         Finally
-                             Done.Set()
-                         End Try
-                     End Sub)
-            Done.Wait()
-        End Using
+        Dim Done As New ManualResetEventSlim
+        Jobs.Add(Sub()
+                     Try
+                         Test()
+                     Catch ex As Exception
+                         Failure = ExceptionDispatchInfo.Capture(ex)
+                     Finally
+                         Done.Set()
+                     End Try
+                 End Sub)
+        Stuck = Not Done.Wait(TimeSpan.FromMinutes(3))
+        If Stuck Then Throw New TimeoutException("The test did not end in three minutes.")
         If Failure IsNot Nothing Then Failure.Throw()
     End Sub
 

@@ -85,21 +85,10 @@ Public Class PlayerTests
                 Form.mPlayer.Ctlcontrols.currentPosition = 35
                 ClickButton(Form.MPcontrols.tbButtons, Form.MPcontrols.cSelStrt)
                 Assert.Equal("00:09.850-00:19.850 00:34.850-", Rows(Form))
-                Quit(Form)
-            End Sub)
-    End Sub
-
-    <Fact>
-    Sub AnEndMarkBeforeTheStartIsIgnored()
-        Run(Sub()
-                Dim Form As frmMain = Start()
-                Load(Form, Clip(".mpg"))
-                Form.mPlayer.Ctlcontrols.pause()
-                Form.mPlayer.Ctlcontrols.currentPosition = 20
-                Press(Form, Keys.Home)
-                Form.mPlayer.Ctlcontrols.currentPosition = 15
-                Press(Form, Keys.End)
-                Assert.Equal("00:19.850-", Rows(Form))
+                ' An end before the start is ignored.
+                Form.mPlayer.Ctlcontrols.currentPosition = 30
+                ClickButton(Form.MPcontrols.tbButtons, Form.MPcontrols.cSelEnd)
+                Assert.Equal("00:09.850-00:19.850 00:34.850-", Rows(Form))
                 Quit(Form)
             End Sub)
     End Sub
@@ -115,6 +104,8 @@ Public Class PlayerTests
                 Dim List As ListView = Form.lvPositions
                 List.Items(0).Selected = True
                 Invoke(List, "OnKeyDown", New KeyEventArgs(Keys.C Or Keys.Control))
+                Invoke(Form.SegMenu, "OnPopup", EventArgs.Empty)
+                Assert.True(Form.MenuItem11.Enabled)
                 Invoke(List, "OnKeyDown", New KeyEventArgs(Keys.V Or Keys.Control))
                 Assert.Equal("00:10.000-00:20.000 00:10.000-00:20.000 00:30.000-00:40.000", Rows(Form))
                 List.SelectedItems.Clear()
@@ -241,6 +232,11 @@ Public Class PlayerTests
         Run(Sub()
                 Dim Clips As String = Path.Combine(NewFolder("unload"), "kept.MoviClip")
                 Dim Form As frmMain = Start()
+                Load(Form, Clip(".mpg"))
+                Using Answers As New Dialogs()
+                    Form.mnuUnload.PerformClick()
+                    Assert.Empty(Answers.Told)
+                End Using
                 Load(Form, Clip(".mpg"))
                 Form.lvPositions.Items.Clear()
                 AddRow(Form, "00:10.000", "00:20.000")

@@ -13,6 +13,8 @@ Public Class SettingsTests
         Dim Before As Integer = If(File.Exists(Opened), File.ReadAllLines(Opened).Length, 0)
         Act()
         WaitFor(Function() File.Exists(Opened) AndAlso File.ReadAllLines(Opened).Length > Before, "the opener")
+        ' Under Mono, the opener's end, if it comes while a message box is up, ends that box.
+        Pump(500)
         Return File.ReadAllLines(Opened).Last()
     End Function
 
