@@ -130,38 +130,27 @@ Public Class PlayerTests
     End Sub
 
     <Fact>
-    Sub PlaysTheSelectedPartsOneAfterTheOtherAndStopsAfterTheLast()
+    Sub PlaysTheSelectedPartsInTurnThenStopsOrStartsAgainInALoop()
         Run(Sub()
                 Dim Form As frmMain = Start()
                 Load(Form, Clip(".mpg"))
                 Form.lvPositions.Items.Clear()
                 AddRow(Form, "00:01.000", "00:02.000")
                 AddRow(Form, "00:05.000", "00:06.000")
-                Form.mnuPlaySel.PerformClick()
                 Dim Player As AxWMPLib.AxWindowsMediaPlayer = Form.mPlayer
+                Form.mnuPlaySel.PerformClick()
                 Assert.Equal(1, Player.Ctlcontrols.currentPosition, 1)
                 WaitFor(Function() Player.Ctlcontrols.currentPosition >= 5, "the second part")
                 WaitFor(Function() Not Field(Of Boolean)(Form, "mPlaySelected"), "the end of the last part")
                 Assert.NotEqual(WMPLib.WMPPlayState.wmppsPlaying, Player.playState)
-                Quit(Form)
-            End Sub)
-    End Sub
 
-    <Fact>
-    Sub PlayInLoopStartsAgainAfterTheLastPart()
-        Run(Sub()
-                Dim Form As frmMain = Start()
-                Load(Form, Clip(".mpg"))
-                Form.lvPositions.Items.Clear()
-                AddRow(Form, "00:01.000", "00:02.000")
-                AddRow(Form, "00:05.000", "00:06.000")
                 Form.mnuLoop.PerformClick()
                 Assert.True(Form.cLoop.Pushed)
+                Form.lvPositions.SelectedItems.Clear()
                 Form.lvPositions.Items(1).Selected = True
                 Form.mnuTestSeg.PerformClick()
-                Assert.Equal(5, Form.mPlayer.Ctlcontrols.currentPosition, 1)
+                Assert.Equal(5, Player.Ctlcontrols.currentPosition, 1)
                 Form.mnuPlaySel.PerformClick()
-                Dim Player As AxWMPLib.AxWindowsMediaPlayer = Form.mPlayer
                 WaitFor(Function() Player.Ctlcontrols.currentPosition >= 5, "the second part")
                 WaitFor(Function() Player.Ctlcontrols.currentPosition < 2, "the first part again")
                 Assert.Equal(WMPLib.WMPPlayState.wmppsPlaying, Player.playState)
