@@ -17,11 +17,7 @@ Public Class EditingTests
         For Each Spec As ToolSpec In Field(Of StdToolMgr)(Form, "mStdToolMgr").ToolList
             If Spec.Path.Name = "rmeditor" Then Spec.Path.Value = Path.Combine(Folder, "rmeditor")
         Next
-        Load(Form, Movie)
-        Form.lvPositions.Items.Clear()
-        For i As Integer = 0 To Parts.Length - 1 Step 2
-            AddRow(Form, TimeSpan.FromSeconds(Parts(i)).ToString("mm\:ss\.fff"), TimeSpan.FromSeconds(Parts(i + 1)).ToString("mm\:ss\.fff"))
-        Next
+        LoadMarked(Form, Movie, (From Part In Parts Select TimeSpan.FromSeconds(Part).ToString("mm\:ss\.fff")).ToArray())
         Return Form
     End Function
 

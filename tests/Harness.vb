@@ -172,8 +172,16 @@ Module Harness
         Return String.Join(" ", From Row As ListViewItem In Form.lvPositions.Items Select Row.Text & "-" & If(Row.SubItems.Count > 1, Row.SubItems(1).Text, ""))
     End Function
 
-    Sub AddRow(ByVal Form As Editor.frmMain, ByVal Start As String, ByVal Finish As String)
-        Form.lvPositions.Items.Add(Start).SubItems.Add(Finish)
+    ''' <summary>
+    ''' Opens the media as File > Open does, and puts the parts given ("mm:ss.fff" start, end, ...)
+    ''' in the place of its start mark.
+    ''' </summary>
+    Sub LoadMarked(ByVal Form As Editor.frmMain, ByVal Media As String, ParamArray Parts() As String)
+        Load(Form, Media)
+        Form.lvPositions.Items.Clear()
+        For i As Integer = 0 To Parts.Length - 1 Step 2
+            Form.lvPositions.Items.Add(Parts(i)).SubItems.Add(Parts(i + 1))
+        Next
     End Sub
 
     ''' <summary>

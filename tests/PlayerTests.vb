@@ -97,10 +97,7 @@ Public Class PlayerTests
     Sub EditsTheSelectedParts()
         Run(Sub()
                 Dim Form As frmMain = Start()
-                Load(Form, Clip(".mpg"))
-                Form.lvPositions.Items.Clear()
-                AddRow(Form, "00:10.000", "00:20.000")
-                AddRow(Form, "00:30.000", "00:40.000")
+                LoadMarked(Form, Clip(".mpg"), "00:10.000", "00:20.000", "00:30.000", "00:40.000")
                 Dim List As ListView = Form.lvPositions
                 List.Items(0).Selected = True
                 Invoke(List, "OnKeyDown", New KeyEventArgs(Keys.C Or Keys.Control))
@@ -133,10 +130,7 @@ Public Class PlayerTests
     Sub PlaysTheSelectedPartsInTurnThenStopsOrStartsAgainInALoop()
         Run(Sub()
                 Dim Form As frmMain = Start()
-                Load(Form, Clip(".mpg"))
-                Form.lvPositions.Items.Clear()
-                AddRow(Form, "00:01.000", "00:02.000")
-                AddRow(Form, "00:05.000", "00:06.000")
+                LoadMarked(Form, Clip(".mpg"), "00:01.000", "00:02.000", "00:05.000", "00:06.000")
                 Dim Player As AxWMPLib.AxWindowsMediaPlayer = Form.mPlayer
                 Form.mnuPlaySel.PerformClick()
                 Assert.Equal(1, Player.Ctlcontrols.currentPosition, 1)
@@ -163,10 +157,7 @@ Public Class PlayerTests
         Run(Sub()
                 Dim Clips As String = Path.Combine(NewFolder("cliplist"), "parts.MoviClip")
                 Dim Form As frmMain = Start()
-                Load(Form, Clip(".mpg"))
-                Form.lvPositions.Items.Clear()
-                AddRow(Form, "00:10.000", "00:20.000")
-                AddRow(Form, "00:35.000", "00:40.000")
+                LoadMarked(Form, Clip(".mpg"), "00:10.000", "00:20.000", "00:35.000", "00:40.000")
                 Using New Dialogs(Clips)
                     Form.mnuSaveMask.PerformClick()
                 End Using
@@ -226,9 +217,7 @@ Public Class PlayerTests
                     Form.mnuUnload.PerformClick()
                     Assert.Empty(Answers.Told)
                 End Using
-                Load(Form, Clip(".mpg"))
-                Form.lvPositions.Items.Clear()
-                AddRow(Form, "00:10.000", "00:20.000")
+                LoadMarked(Form, Clip(".mpg"), "00:10.000", "00:20.000")
                 Using New Dialogs(Clips)
                     Form.mnuSaveMask.PerformClick()
                 End Using
@@ -258,10 +247,7 @@ Public Class PlayerTests
     Sub GivesThePartsForEachMode()
         Run(Sub()
                 Dim Form As frmMain = Start()
-                Load(Form, Clip(".mpg"))
-                Form.lvPositions.Items.Clear()
-                AddRow(Form, "00:35.000", "00:40.000")
-                AddRow(Form, "00:10.000", "00:20.000")
+                LoadMarked(Form, Clip(".mpg"), "00:35.000", "00:40.000", "00:10.000", "00:20.000")
                 Dim Parts As Func(Of AbstractMediaHandler.Mode, String) = Function(Mode) String.Join(" ", From Part As Segment In CType(Invoke(Form, "GetSegmentArray", Mode), Segment()) Select Math.Round(Part.Start) & "-" & Math.Round(Part.Finish))
                 Assert.Equal("35-40 10-20", Parts(AbstractMediaHandler.Mode.SaveSelected))
                 Assert.Equal("35-40 10-20", Parts(AbstractMediaHandler.Mode.SaveSeparate))
