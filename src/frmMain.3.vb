@@ -212,12 +212,11 @@ Partial Public Class frmMain
                 UpdateSelDur()
 
                 ' A file opened while another tab is showing is stopped. On the player tab the
-                ' timer runs only for audio.
+                ' timer runs for audio, and while a clip list plays its parts.
                 If mainTabs.SelectedTab IsNot tabPlayer Then
                     mPlayer.Ctlcontrols.stop()
                 Else
-                    ' disable timer to track video....
-                    Timer.Enabled = mIsAudio
+                    Timer.Enabled = mIsAudio OrElse mPlaySelected
                 End If
 
             Case WMPOpenState.wmposMediaChanging ' opening a file

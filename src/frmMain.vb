@@ -314,6 +314,7 @@ Partial Public Class frmMain
         Waiting(True)
         If Not CreateHandler(Extension) Then
             Waiting(False)
+            UpdateTitle("", "")
             Exit Sub
         End If
         mAudioWF = Nothing

@@ -74,6 +74,8 @@ Public Class EditingTests
                 Dim Form As frmMain = Prepared(".rm", "saverm", 10, 15, 40, 50)
                 Save(Form, Form.mnuSave, Output(Form, "out.rm"))
                 Assert.Equal(15, Length(Output(Form, "out.rm")), 0)
+                Form.mnuInfo.PerformClick()
+                Assert.Contains("File: " & Form.mPlayer.URL & vbCrLf & "codec_name=rv10", Form.rtfTrace.Text)
                 Quit(Form)
             End Sub)
     End Sub

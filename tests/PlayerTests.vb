@@ -35,6 +35,7 @@ Public Class PlayerTests
     Sub RefusesADroppedFileOfAKindThatNoHandlerTakes()
         Run(Sub()
                 Dim Form As frmMain = Start()
+                Load(Form, Clip(".wmv"))
                 Dim Text As String = Path.Combine(Work, "notes.txt")
                 File.WriteAllText(Text, "not a movie")
                 Using Answers As New Dialogs("OK")
@@ -43,6 +44,7 @@ Public Class PlayerTests
                 End Using
                 Assert.False(Form.mPlayer.Visible)
                 Assert.Equal("", Form.mPlayer.URL)
+                Assert.DoesNotContain(" - ", Form.Text)
                 Quit(Form)
             End Sub)
     End Sub
@@ -58,6 +60,8 @@ Public Class PlayerTests
                 Assert.Equal(WMPLib.WMPPlayState.wmppsPaused, Player.playState)
                 Invoke(Form.MPcontrols.lplayPos, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, Form.MPcontrols.lplayPos.Width \ 2, 5, 0))
                 Assert.Equal(30, Player.Ctlcontrols.currentPosition, 0)
+                Invoke(Player, "OnKeyUp", New KeyEventArgs(Keys.Right Or Keys.Control))
+                Assert.Equal(32, Player.Ctlcontrols.currentPosition, 0)
                 ClickButton(Form.MPcontrols.tbButtons, Form.MPcontrols.cFFwd)
                 Assert.Equal(2, Player.settings.rate)
                 Form.MPcontrols.VolBar.Value = 35
@@ -157,7 +161,7 @@ Public Class PlayerTests
         Run(Sub()
                 Dim Clips As String = Path.Combine(NewFolder("cliplist"), "parts.MoviClip")
                 Dim Form As frmMain = Start()
-                LoadMarked(Form, Clip(".mpg"), "00:10.000", "00:20.000", "00:35.000", "00:40.000")
+                LoadMarked(Form, Clip(".mpg"), "00:01.000", "00:02.000", "00:35.000", "00:40.000")
                 Using New Dialogs(Clips)
                     Form.mnuSaveMask.PerformClick()
                 End Using
@@ -167,8 +171,9 @@ Public Class PlayerTests
                 Form = Start()
                 Load(Form, Clips)
                 Assert.Equal(Clip(".mpg"), Form.mPlayer.URL)
-                Assert.Equal("00:10.000-00:20.000 00:35.000-00:40.000", Rows(Form))
+                Assert.Equal("00:01.000-00:02.000 00:35.000-00:40.000", Rows(Form))
                 Assert.EndsWith(" - clip.mpg [parts]", Form.Text)
+                WaitFor(Function() Form.mPlayer.Ctlcontrols.currentPosition >= 35, "the second part", 5)
                 Quit(Form)
             End Sub)
     End Sub

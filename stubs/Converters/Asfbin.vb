@@ -53,8 +53,7 @@ Module Asfbin
 
         If Info Then
             For Each Input As String In Inputs
-                Console.WriteLine("File: " & Input)
-                Console.Write(Probe("-show_entries format=duration,size,bit_rate:stream=codec_type,codec_name -of default=nw=1 " & Q(Input)))
+                Describe(Input)
                 Console.WriteLine("Keyframes: " & String.Join(" ", From Frame In KeyFrames(Input) Select Frame(0)))
             Next
             Return 0

@@ -53,6 +53,14 @@ Module Program
         Return Output
     End Function
 
+    ''' <summary>
+    ''' Prints the file's name, duration, size, bit rate and streams.
+    ''' </summary>
+    Sub Describe(ByVal File As String)
+        Console.WriteLine("File: " & File)
+        Console.Write(Probe("-show_entries format=duration,size,bit_rate:stream=codec_type,codec_name -of default=nw=1 " & Q(File)))
+    End Sub
+
     Function Duration(ByVal File As String) As Double
         Return Number(Probe("-show_entries format=duration -of csv=p=0 " & Q(File)))
     End Function

@@ -1,7 +1,8 @@
 ' Stand-in for rmeditor, the Real Media editor, for the arguments that RMhandler passes:
 '   -i IN -o OUT -s START -e END   cuts IN from START to END ("mm:ss.ff", "hh:mm:ss.ff" or
 '                                  seconds) into OUT;
-'   -i A -i B ... -o OUT           joins the inputs into OUT.
+'   -i A -i B ... -o OUT           joins the inputs into OUT;
+'   -i A [-i B ...]                prints each input's duration and streams.
 Module Rmeditor
 
     Function Run(ByVal Args() As String) As Integer
@@ -24,6 +25,12 @@ Module Rmeditor
                     Return 1
             End Select
         Next
+        If Output Is Nothing AndAlso Inputs.Count > 0 Then
+            For Each Input As String In Inputs
+                Describe(Input)
+            Next
+            Return 0
+        End If
         If Output Is Nothing OrElse Inputs.Count = 0 Then
             Console.Error.WriteLine("An input (-i) and an output (-o) are needed.")
             Return 1

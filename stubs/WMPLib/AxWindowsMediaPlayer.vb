@@ -281,7 +281,7 @@ Namespace AxWMPLib
             MyBase.OnKeyUp(e)
             If e.KeyCode = Keys.Escape Then fullScreen = False
             Dim Shift As Integer = If(e.Shift, 1, 0) Or If(e.Control, 2, 0) Or If(e.Alt, 4, 0)
-            RaiseEvent KeyUpEvent(Me, New _WMPOCXEvents_KeyUpEvent(CShort(e.KeyValue), CShort(Shift)))
+            RaiseEvent KeyUpEvent(Me, New _WMPOCXEvents_KeyUpEvent(CShort(e.KeyCode), CShort(Shift)))
         End Sub
 
         Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
