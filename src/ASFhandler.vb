@@ -93,7 +93,8 @@ Public Class ASFhandler
             writer.Close()
 
             '-- Setup the arguements
-            Args = " -l TempMovica.@@@ -infokf"
+            ' The converter runs in its own folder, so it is given the list's full path.
+            Args = " -l """ & Path.GetFullPath("TempMovica.@@@") & """ -infokf"
 
             '--- Run asfbin
             RunConverter(Args)
@@ -185,7 +186,7 @@ Public Class ASFhandler
             '-- Build the command
             Dim strCommand As String
             strCommand = "-i """ & mInFile & """"
-            strCommand &= " -s MovicaTemp.@@@ -sep -o """ & AddDefaultPathIfNeeded(StripExtension(Filename))
+            strCommand &= " -s """ & Path.GetFullPath("MovicaTemp.@@@") & """ -sep -o """ & AddDefaultPathIfNeeded(StripExtension(Filename))
             If mIsAudio = True Then
                 strCommand &= "{000}.wma"" -unique -y"
             Else
@@ -228,7 +229,7 @@ Public Class ASFhandler
             '-- Build the command
             Dim strCommand As String
             strCommand = "-i """ & mInFile & """"
-            strCommand &= " -s MovicaTemp.@@@ -sep -o """ & AddDefaultPathIfNeeded(StripExtension(Filename))
+            strCommand &= " -s """ & Path.GetFullPath("MovicaTemp.@@@") & """ -sep -o """ & AddDefaultPathIfNeeded(StripExtension(Filename))
             If mIsAudio = True Then
                 strCommand &= "{000}.wma"" -unique -y"
             Else

@@ -25,6 +25,8 @@ Public MustInherit Class AbstractMediaHandler
     Friend mMediaDuration As Double
     Friend mOptions As Collections.Specialized.NameValueCollection
     Friend mIsAudio As Boolean
+    ' When the last Save or Split began; FileCount counts only files written since.
+    Friend mStarted As Date
 
     WithEvents ProcessCaller As ProcessCaller
 
@@ -87,6 +89,7 @@ Public MustInherit Class AbstractMediaHandler
                                         ByVal Segments() As Segment, _
                                         Optional ByVal Mode As Mode = Mode.SaveSelected) As Boolean
         mOutFile = Filename
+        mStarted = Now
         ' Any existing output is removed first. FileInfo.Delete does nothing when the file is
         ' absent.
         DeleteFile(mOutFile)
@@ -106,17 +109,20 @@ Public MustInherit Class AbstractMediaHandler
                                         ByVal Duration As Double, _
                                         ByVal MediaDuration As Double) As Boolean
         mOutFile = Filename
+        mStarted = Now
         ShowInfo()
     End Function
 
     Public Overridable Function Split(ByVal Filename As String, ByVal Size As Integer) As Boolean
         mOutFile = Filename
+        mStarted = Now
         ShowInfo()
     End Function
 
     Public Overridable Function Split(ByVal Filename As String, ByVal Pieces As Short, _
                                         Optional ByVal MediaDuration As Double = 0) As Boolean
         mOutFile = Filename
+        mStarted = Now
         ShowInfo()
     End Function
 
@@ -355,7 +361,8 @@ Public MustInherit Class AbstractMediaHandler
                 ' clip* matches clip0001.wmv and clip0002.wmv.
                 Pattern = StripPath(StripExtension(Outfile)) & "*"
             End If
-            Return F.Directory.GetFiles(Pattern).Length
+            ' Older files of that name, and the input itself, are not counted.
+            Return Array.FindAll(F.Directory.GetFiles(Pattern), Function(Found) Found.LastWriteTime >= mStarted).Length
         Catch ex As System.Exception
             ' -1 marks a failed count, as distinct from zero files.
             Return -1

@@ -94,7 +94,9 @@ Public MustInherit Class AbstractToolMgr
             ToolNode = TempNode
             ' Each saved tool name must match a catalog DisplayName. A miss gives -1, and Item(-1)
             ' throws.
+            ' A saved tool that the catalog no longer holds is therefore skipped.
             ToolIndex = FindToolIndex(ToolNode.SelectSingleNode("DisplayName").InnerText)
+            If ToolIndex < 0 Then Continue For
             Spec = mList.Item(ToolIndex)
             'See if the tool is enabled
             Spec.Enabled = ToolNode.SelectSingleNode("Enabled").InnerText = "yes"
@@ -116,7 +118,7 @@ Public MustInherit Class AbstractToolMgr
         ListOfFilters = mDshowList.GetList
         reqfil = mDshowList.isFilterAvailable(Spec.Filter)
         ' The path is checked only when the catalog marks it as required.
-        reqpath = Not Spec.Path.Required Or New FileInfo(Spec.Path.Value).Exists
+        reqpath = Not Spec.Path.Required OrElse File.Exists(Spec.Path.Value)
         isValid = reqfil And reqpath
     End Function
 

@@ -151,6 +151,7 @@ Public Class FLVhandler
                 mKeyFrames(I) = Val(values(I + 1))
             Next
 
+            If mKeyFrames.Length = 0 Then Return False
             Return Not (mKeyFrames Is Nothing)
         End If
     End Function
@@ -171,7 +172,7 @@ Public Class FLVhandler
         ' gives "2500".
         Index = Index Xor -1
 
-        If Index >= mKeyFrames.Length - 1 Then
+        If Index >= mKeyFrames.Length Then
             Return CStr(CInt(mKeyFrames(mKeyFrames.Length - 1) * 1000))
         Else
             Return CStr(CInt(mKeyFrames(Math.Max(Index - 1, 0)) * 1000))
@@ -294,10 +295,9 @@ Public Class FLVhandler
 
         Try
             System.Threading.Thread.Sleep(1000)
-            ' Counts files in the default directory whose names start with the stripped name;
+            ' Counts the files that the split wrote whose names start with the stripped name;
             ' any exception returns False.
-            Dim di As New DirectoryInfo(GetDefaultDir)
-            If di.GetFiles(StripPath(StripExtension(Filename)) & "*").Length >= NumParts Then
+            If FileCount(Filename) >= NumParts Then
                 Return True
             Else
                 Return False
@@ -332,8 +332,7 @@ Public Class FLVhandler
 
         Try
             System.Threading.Thread.Sleep(1000)
-            Dim di As New DirectoryInfo(GetDefaultDir)
-            If di.GetFiles(StripPath(StripExtension(Filename)) & "*").Length >= Pieces Then
+            If FileCount(Filename) >= Pieces Then
                 Return True
             Else
                 Return False

@@ -170,7 +170,10 @@ Public Class MPGhandler
         For I = 1 To (N - 2)
             rc &= " [" & CFmt(Duration * I) & cNumDelimiter & CFmt(Duration * (I + 1)) & "]"
         Next
-        rc &= " [" & CFmt(Duration * (N - 1)) & cNumDelimiter & "]"
+        ' A single piece is the first range alone.
+        If N > 1 Then
+            rc &= " [" & CFmt(Duration * (N - 1)) & cNumDelimiter & "]"
+        End If
 
         If mIsAudio Then
             SafeHarborMsg()

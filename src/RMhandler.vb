@@ -139,6 +139,7 @@ Public Class RMhandler
             str.Close()
         Catch exc As Exception
             MsgBox("Error in creating the job file" & vbCrLf & exc.Message)
+            Exit Sub
         Finally
             ' StreamWriter allows Close to be called again, so this also closes the file when
             ' writing failed.
@@ -197,10 +198,9 @@ Public Class RMhandler
         ' Any exception while counting falls through and returns False.
         Try
             Thread.Sleep(1000)
-            Dim d As New DirectoryInfo(GetDefaultDir)
-            ' Every file in the default folder whose name starts with the base name counts,
-            ' including older ones.
-            If d.GetFiles(StripPath(StripExtension(Filename)) & "*").Length >= Pieces Then
+            ' Every file in the pieces' folder whose name starts with the base name counts, if
+            ' the split wrote it.
+            If FileCount(Filename) >= Pieces Then
                 Return True
             Else
                 Return False
@@ -236,8 +236,7 @@ Public Class RMhandler
             Next
             Try
                 Thread.Sleep(1000)
-                Dim d As New DirectoryInfo(GetDefaultDir)
-                If d.GetFiles(StripPath(StripExtension(Filename)) & "*").Length >= Pieces Then
+                If FileCount(Filename) >= Pieces Then
                     Return True
                 Else
                     Return False

@@ -816,6 +816,8 @@ Partial Public Class frmMain
 
         If SimCtr > 0 Then
             ReDim Preserve sims(SimCtr - 1)
+        Else
+            sims = Nothing
         End If
 
         Return sims

@@ -55,6 +55,10 @@ Partial Public Class frmMain
 			End With
 		Catch ex As Exception
 			MsgBox(ex.Message)
+			mPlayer.URL = ""
+			mHandler = Nothing
+			SwitchVisual(True)
+			Return False
 		End Try
 
 		SwitchVisual(False)
@@ -645,8 +649,10 @@ Partial Public Class frmMain
             UpdateTitle(InFileObj.Name, mHandler.StripPath(mHandler.StripExtension(OutFile)))
             mSelsDirty = False
 
+		Catch ex As Exception
+			MsgBox("Error in saving the MoviClip" & vbCrLf & ex.Message)
 		Finally
-			MaskWriter.Close()
+			If MaskWriter IsNot Nothing Then MaskWriter.Close()
 		End Try
 	End Sub
 

@@ -213,6 +213,7 @@ Public Class ucMPcontrols
         ' DrawSlider skips while this is set, so it does not draw a bitmap that is being replaced.
         mDrawing = True
 
+        If mBitMap IsNot Nothing Then mBitMap.Dispose()
         mBitMap = Nothing
         mBitMap = New Bitmap(lplayPos.Width, lplayPos.Height)
         Dim loMapGr As Graphics = Graphics.FromImage(mBitMap)
@@ -229,6 +230,7 @@ Public Class ucMPcontrols
                 lnX = lnScale * mFrames(I)
                 loMapGr.DrawLine(loPen, lnX, 0, lnX, lnH)
             Next
+            loPen.Dispose()
         End If
 
         loMapGr.Dispose()
@@ -312,6 +314,8 @@ Public Class ucMPcontrols
 
     Private Sub lplaypos_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lplayPos.MouseUp
 
+        ' A press outside the slider has already sought on MouseDown.
+        If Not mDragOn Then Exit Sub
         mDragOn = False
         ' A press on the slider with no movement raises nothing.
         If mSliderSrt <> mSliderPos Then
@@ -325,6 +329,8 @@ Public Class ucMPcontrols
             End If
             RaiseEvent SliderMoved(lsngSec)
 
+        ElseIf mPlayer.playState = WMPLib.WMPPlayState.wmppsPlaying Then
+            Timer.Enabled = True
         End If
 
     End Sub
@@ -342,6 +348,7 @@ Public Class ucMPcontrols
             loGraph.Clear(Drawing.Color.Beige)
             loGraph.DrawImageUnscaled(mBitMap, 0, 0)
             loGraph.DrawRectangle(mPen, mSliderPos, 2, mSliderW, lplayPos.Height - 6)
+            loGraph.Dispose()
 
         ElseIf mGraphOn Then
 
@@ -352,6 +359,7 @@ Public Class ucMPcontrols
 
             mPen.Color = Color.Blue
             loGraph.DrawLine(mPen, e.X, 0, e.X, lplayPos.Height)
+            loGraph.Dispose()
 
         End If
 
@@ -375,6 +383,7 @@ Public Class ucMPcontrols
 
         Catch ex As Exception
         End Try
+        loGraph.Dispose()
 
     End Sub
 

@@ -59,10 +59,12 @@ Public Class EditingTests
     <Fact>
     Sub SavesTheSelectionsAsSeparateFiles()
         Run(Sub()
-                Dim Form As frmMain = Prepared(".flv", "sepflv", 5, 10, 20, 30)
+                Dim Form As frmMain = Prepared(".flv", "sepflv", 5, 10, 20, 30, 59.3, 60)
                 Save(Form, Form.mnuSaveSepFiles, Output(Form, "out.flv"))
                 Assert.Equal(5, Length(Output(Form, "out001.flv")), 0)
                 Assert.Equal(10, Length(Output(Form, "out002.flv")), 0)
+                ' The last part starts at the keyframe before it, 59.065 s, not at the one after.
+                Assert.InRange(Length(Output(Form, "out003.flv")), 0.9, 1)
                 Assert.EndsWith("Success !" & vbCrLf, Form.rtfTrace.Text)
                 Quit(Form)
             End Sub)
@@ -122,6 +124,9 @@ Public Class EditingTests
                 Form.mainTabs.SelectedTab = Form.tabSplit
                 Form.numSec.Value = 25
                 Form.radTime.Checked = True
+                ' Started from another folder, with no segments file of an earlier split in its own.
+                Environment.CurrentDirectory = Path.GetDirectoryName(Form.mPlayer.URL)
+                File.Delete(Folder & "MovicaTemp.@@@")
                 Form.cSplit.PerformClick()
                 Assert.Equal(25, Length(Output(Form, "clip_part001.wmv")), 0)
                 Assert.Equal(25, Length(Output(Form, "clip_part002.wmv")), 0)
@@ -195,6 +200,8 @@ Public Class EditingTests
                 Assert.Equal("part2.wmv part1.wmv", Listed())
                 ClickButton(Form.tbJoin, Form.cSort)
                 Assert.Equal("part1.wmv part2.wmv", Listed())
+                ' Started from another folder.
+                Environment.CurrentDirectory = Work
                 ClickButton(Form.tbJoin, Form.cInfo)
                 Assert.Contains("File: " & Path.Combine(Parts, "part2.wmv"), Form.rtfTrace.Text)
                 Form.chkDel.Checked = True
@@ -209,6 +216,11 @@ Public Class EditingTests
                 Assert.Equal("part1.wmv", Listed())
                 ClickButton(Form.tbJoin, Form.cClear)
                 Assert.Equal("", Listed())
+                File.WriteAllText(Path.Combine(Parts, "joined.txt"), "")
+                Using New Dialogs(Path.Combine(Parts, "joined.wmv"))
+                    ClickButton(Form.tbJoin, Form.cOpen)
+                End Using
+                Assert.Equal("joined.wmv", Listed())
                 Quit(Form)
             End Sub)
     End Sub
@@ -290,6 +302,14 @@ Public Class EditingTests
                     Assert.False(Handler.Save(Output(Form, "out.wmv"), {New Segment With {.Start = 1, .Finish = 2}}))
                     Assert.Equal({"Could not complete operation. Please try again later."}, Answers.Told)
                 End Using
+                ' Neither the movie itself nor a piece of an earlier split is a sign of success.
+                Dim Damaged As String = Output(Form, "damaged.wmv")
+                File.WriteAllText(Damaged, "not a movie")
+                File.Copy(Form.mPlayer.URL, Output(Form, "damaged001.wmv"))
+                Assert.False(New ASFhandler(Form, Damaged).Split(Damaged, 30.0, 60.0))
+                Dim Real As New RMhandler(Form, Damaged) With {.mCutterPath = Folder}
+                Assert.False(Real.Split(Damaged, 30.0, 60.0))
+                Assert.False(Real.Split(Damaged, CShort(2), 60.0))
                 Quit(Form)
             End Sub)
     End Sub

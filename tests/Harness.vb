@@ -96,6 +96,7 @@ Module Harness
         End If
         Unanswered = Nothing
         If Not KeepSettings Then File.Delete(Path.Combine(Folder, "Settings.xml"))
+        Environment.CurrentDirectory = Folder
         Editor.Main.gSettings = New Editor.Settings(Path.Combine(Folder, "Settings.xml"))
         Editor.Main.mTranslator.Language = "English"
         Dim Form As New Editor.frmMain()

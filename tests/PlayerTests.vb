@@ -56,6 +56,10 @@ Public Class PlayerTests
                 Load(Form, Clip(".wmv"))
                 Dim Player As AxWMPLib.AxWindowsMediaPlayer = Form.mPlayer
                 Assert.Equal(WMPLib.WMPPlayState.wmppsPlaying, Player.playState)
+                Dim OnSlider As New MouseEventArgs(MouseButtons.Left, 1, Field(Of Integer)(Form.MPcontrols, "mSliderPos") + 3, 5, 0)
+                Invoke(Form.MPcontrols.lplayPos, "OnMouseDown", OnSlider)
+                Invoke(Form.MPcontrols.lplayPos, "OnMouseUp", OnSlider)
+                Assert.True(Form.MPcontrols.Timer.Enabled)
                 ClickButton(Form.MPcontrols.tbButtons, Form.MPcontrols.cPlay)
                 Assert.Equal(WMPLib.WMPPlayState.wmppsPaused, Player.playState)
                 Invoke(Form.MPcontrols.lplayPos, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, Form.MPcontrols.lplayPos.Width \ 2, 5, 0))
@@ -174,6 +178,13 @@ Public Class PlayerTests
                 Assert.Equal("00:01.000-00:02.000 00:35.000-00:40.000", Rows(Form))
                 Assert.EndsWith(" - clip.mpg [parts]", Form.Text)
                 WaitFor(Function() Form.mPlayer.Ctlcontrols.currentPosition >= 35, "the second part", 5)
+                Directory.Delete(Path.GetDirectoryName(Clips), True)
+                Form.lvPositions.Items(0).Selected = True
+                Form.cEndFrFwd.PerformClick()
+                Using Answers As New Dialogs("Yes", "OK")
+                    Form.mnuUnload.PerformClick()
+                    Assert.StartsWith("Error in saving the MoviClip", Answers.Told(1))
+                End Using
                 Quit(Form)
             End Sub)
     End Sub
@@ -292,6 +303,14 @@ Public Class PlayerTests
                 End Using
                 Assert.Equal(0, Form.lvPositions.Items.Count)
                 Assert.Equal("", Form.statDur.Text)
+                Dim Flash As String = Path.ChangeExtension(Broken, ".flv")
+                File.WriteAllText(Flash, "not a flash video")
+                Using Answers As New Dialogs(Flash, "No", "OK")
+                    Form.mnuOpen.PerformClick()
+                    Assert.Equal("Keyframe list is empty. Editing will not be possible", Answers.Told.Last())
+                End Using
+                Assert.Null(Field(Of AbstractMediaHandler)(Form, "mHandler"))
+                Assert.Equal("", Form.mPlayer.URL)
                 Quit(Form)
             End Sub)
     End Sub

@@ -122,7 +122,8 @@ Public Class SettingsTests
                 Start().Dispose()
                 Dim Saved As New Xml.XmlDocument
                 Saved.LoadXml("<Tools><Tool><DisplayName>Real Media (rmeditor)</DisplayName><Enabled>yes</Enabled><Path>/nowhere/rmeditor</Path></Tool>" &
-                              "<Tool><DisplayName>Flash video (flvtool2)</DisplayName><Enabled></Enabled><Path>flvtool2</Path></Tool></Tools>")
+                              "<Tool><DisplayName>Flash video (flvtool2)</DisplayName><Enabled></Enabled><Path></Path></Tool>" &
+                              "<Tool><DisplayName>A tool no longer in the catalog</DisplayName><Enabled>yes</Enabled><Path></Path></Tool></Tools>")
                 Main.gSettings.Item("Tools") = Saved.DocumentElement
                 Dim Tools As New StdToolMgr
                 Dim Real As ToolSpec = Tools.ToolList.Cast(Of ToolSpec).Single(Function(Spec) Spec.Path.Name = "rmeditor")
@@ -135,6 +136,8 @@ Public Class SettingsTests
                 Real.Enabled = False
                 Assert.DoesNotContain(".rm", Tools.ValidExtenstions(True))
                 Assert.Contains(".rm", Tools.ValidExtenstions(False))
+                Real.Path.Value = ""
+                Assert.False(Tools.isValid(Real.DisplayName))
             End Sub)
     End Sub
 

@@ -1,6 +1,7 @@
 ' Stand-in for flvtool2, the Flash video metadata tool, for the arguments that FLVhandler passes:
 '   -P FILE                  prints the metadata, the keyframe times after "    times: " and their
-'                            places after "    filepositions: ", each as "- value";
+'                            places after "    filepositions: ", each as "- value"; a file that
+'                            ffprobe cannot read has none;
 '   -U FILE                  writes the metadata, with the keyframe index, into the file;
 '   -Cioa START END IN OUT   cuts IN from START to END (milliseconds) into OUT.
 Imports System.IO
@@ -10,6 +11,10 @@ Module Flvtool2
     Function Run(ByVal Args() As String) As Integer
         Select Case Args(0)
             Case "-P"
+                If Duration(Args(1)) = 0 Then
+                    Console.Error.WriteLine(Args(1) & ": no metadata can be read")
+                    Return 1
+                End If
                 Dim Frames As List(Of String()) = KeyFrames(Args(1))
                 Console.WriteLine("---")
                 Console.WriteLine(Args(1) & ":")
