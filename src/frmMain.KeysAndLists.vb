@@ -2,7 +2,7 @@ Imports System.ComponentModel
 Imports System.IO
 Imports System.IO.File
 
-Imports Bass.Net
+Imports Un4seen.Bass
 Imports WMPLib
 Imports AxWMPLib
 
@@ -246,15 +246,15 @@ Partial Public Class frmMain
         ' frmMain_KeyUp for keys the player control takes itself.
         Select Case e.nKeyCode
 
-            Case 36
+            Case Keys.Home
 
                 StartSelection()
 
-            Case 35
+            Case Keys.End
 
                 EndSelection()
 
-            Case 46
+            Case Keys.Delete
 
                 ' This test is equality, so it matches only one exact modifier state and not that
                 ' state combined with other modifiers. It stands in for the e.Control tests in
@@ -267,7 +267,7 @@ Partial Public Class frmMain
 
                 End If
 
-            Case 32
+            Case Keys.Space
 
                 If mPlayer.playState <> WMPPlayState.wmppsPaused Then
 
@@ -279,7 +279,7 @@ Partial Public Class frmMain
 
                 End If
 
-            Case 37
+            Case Keys.Left
 
                 If e.nShiftState = 2 Then
 
@@ -287,7 +287,7 @@ Partial Public Class frmMain
 
                 End If
 
-            Case 39
+            Case Keys.Right
 
                 If e.nShiftState = 2 Then
 
@@ -295,7 +295,7 @@ Partial Public Class frmMain
 
                 End If
 
-            Case 38
+            Case Keys.Up
 
                 If e.nShiftState = 2 Then
 
@@ -307,7 +307,7 @@ Partial Public Class frmMain
 
                 End If
 
-            Case 40
+            Case Keys.Down
 
                 If e.nShiftState = 2 Then
 
