@@ -143,7 +143,7 @@ Public Class FLVhandler
         '-- If both indeces are found then the list is populated
         If idxEnd >= idxStart Then
             Dim KeyFrameStr As String = mInfo.Substring(idxStart, idxEnd - idxStart)
-            Dim values() As String = KeyFrameStr.Split(CType("-", Char()))
+            Dim values() As String = KeyFrameStr.Split("-"c)
 
             '-- Build frame list
             ReDim mKeyFrames(values.Length - 2)
@@ -212,12 +212,12 @@ Public Class FLVhandler
                 ' Percent signs are doubled because cmd reads % in a batch file as a variable
                 ' marker. Starts snap to keyframes, finishes do not: 3.1 to 10 s gives -Cioa
                 ' 2500 10000 with the keyframes above.
-                cmdfile.WriteLine("flvtool2 -Cioa " & GetKeyframe(mSegments(I).Start) & " " & CInt(mSegments(I).Finish * 1000) & " """ & mInFile.Replace("%", "%%") & """ """ & TempOutFile.Replace("%", "%%") & CStr(I + 1).PadLeft(3, CChar("0")) & ".flv""")
+                cmdfile.WriteLine("flvtool2 -Cioa " & GetKeyframe(mSegments(I).Start) & " " & CInt(mSegments(I).Finish * 1000) & " """ & mInFile.Replace("%", "%%") & """ """ & TempOutFile.Replace("%", "%%") & CStr(I + 1).PadLeft(3, "0"c) & ".flv""")
 
                 '-- Update metadata in each file
                 cmdfile.WriteLine("echo      Updating metadata ")
                 ' Piece numbers are 1-based and padded to three digits: segment 0 writes 001.
-                cmdfile.WriteLine("flvtool2 -U """ & TempOutFile.Replace("%", "%%") & CStr(I + 1).PadLeft(3, CChar("0")) & ".flv""")
+                cmdfile.WriteLine("flvtool2 -U """ & TempOutFile.Replace("%", "%%") & CStr(I + 1).PadLeft(3, "0"c) & ".flv""")
             Next
             '-- Now join them together, if required
             If JoinAtEnd Then
@@ -235,7 +235,7 @@ Public Class FLVhandler
                 For I = 0 To mSegments.Length - 1
                     ' Names must match those the batch file writes; no % doubling, since
                     ' flvjoin reads this file, not cmd.
-                    jobfile.WriteLine(TempOutFile & CStr(I + 1).PadLeft(3, CChar("0")) & ".flv")
+                    jobfile.WriteLine(TempOutFile & CStr(I + 1).PadLeft(3, "0"c) & ".flv")
                 Next
 
                 '-- Now cleanup the command file
@@ -265,7 +265,6 @@ Public Class FLVhandler
     End Sub
     Public Overloads Overrides Function Split(ByVal Filename As String, ByVal Duration As Double, ByVal MediaDuration As Double) As Boolean
         Dim NumParts As Integer
-        Dim Scratch As String
         MyBase.Split(Filename, Duration, MediaDuration)
 
         If MediaDuration = 0 Then Exit Function
@@ -274,7 +273,6 @@ Public Class FLVhandler
         NumParts = CInt(Fix(MediaDuration / Duration))
 
         '-- Setup variables
-        Scratch = String.Empty
         ' Rounds up: 125 s in 60 s parts gives 3 parts.
         If (MediaDuration Mod Duration) > 0 Then NumParts += 1
         Filename = AddDefaultPathIfNeeded(StripExtension(Filename))

@@ -1215,7 +1215,7 @@ Partial Public Class frmMain
             Dim i As Integer
 
             For i = 0 To .SelectedItems.Count - 1
-                mItems(i) = CType(.SelectedItems(i), ListViewItem)
+                mItems(i) = .SelectedItems(i)
             Next
 
         End With
@@ -1313,10 +1313,7 @@ Partial Public Class frmMain
 
         With lvControl
 
-            Dim newitem As ListViewItem
-
-            newitem = CType(Item.Clone, ListViewItem)
-            .Items.Insert(Jump2Pos, newitem)
+            .Items.Insert(Jump2Pos, CType(Item.Clone, ListViewItem))
 
             .Items.Remove(Item)
 

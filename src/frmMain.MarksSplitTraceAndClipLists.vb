@@ -436,10 +436,7 @@ Partial Public Class frmMain
 	''' duration for the rest.
 	''' </summary>
 	Private Sub numPick_Enter(ByVal sender As System.Object, ByVal e As System.EventArgs)
-		Dim CallObject As Control
-		CallObject = CType(sender, Control)
-
-		If CallObject Is numPcs Then
+		If sender Is numPcs Then
 			radPieces.Checked = True
 		Else
 			radTime.Checked = True
@@ -725,10 +722,7 @@ Partial Public Class frmMain
     End Sub
 
 	Private Sub tbPositions_ButtonClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ToolBarButtonClickEventArgs) Handles tbPositions.ButtonClick
-		Dim Button As String
-		Button = CStr(e.Button.Tag)
-
-		Select Case Button
+		Select Case CStr(e.Button.Tag)
 			Case "Open"
 				dlgOpenFile.Filter = "Movica MoviClips |*.moviclip"
 				dlgOpenFile.Multiselect = False

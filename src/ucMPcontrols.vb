@@ -214,7 +214,6 @@ Public Class ucMPcontrols
         mDrawing = True
 
         If mBitMap IsNot Nothing Then mBitMap.Dispose()
-        mBitMap = Nothing
         mBitMap = New Bitmap(lplayPos.Width, lplayPos.Height)
         Dim loMapGr As Graphics = Graphics.FromImage(mBitMap)
         Dim lnPenW As Integer = lplayPos.Width - mPenWide, lnH As Integer = lplayPos.Height
