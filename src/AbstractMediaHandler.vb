@@ -255,13 +255,13 @@ Public MustInherit Class AbstractMediaHandler
         PSI.RedirectStandardOutput = True
 
         Try
-            Dim PP As New System.Diagnostics.Process
-            PP.StartInfo = PSI
-            PP.Start()
+            Dim Converter As New System.Diagnostics.Process
+            Converter.StartInfo = PSI
+            Converter.Start()
             ' Standard output is read to the end before WaitForExit, so a full pipe buffer cannot
             ' block both processes.
-            ReturnOutput = PP.StandardOutput.ReadToEnd
-            PP.WaitForExit()
+            ReturnOutput = Converter.StandardOutput.ReadToEnd
+            Converter.WaitForExit()
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try

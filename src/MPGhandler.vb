@@ -145,7 +145,7 @@ Public Class MPGhandler
 
         Dim N As Integer
         Dim CalcDur As Double
-        Dim rc As String
+        Dim SplitCmd As String
         Dim I As Integer
 
         ' The duration found in the trace caps the caller's value; when none is found the huge
@@ -163,22 +163,22 @@ Public Class MPGhandler
             N += 1
         End If
 
-        rc = "-s -f -b """ & AddDefaultPathIfNeeded(StripExtension(Filename)) & """"
+        SplitCmd = "-s -f -b """ & AddDefaultPathIfNeeded(StripExtension(Filename)) & """"
         ' The first piece is open at the start, the loop adds pieces 2 to N-1, and the last is
         ' open to the end; for N = 3 and 60 s this gives [-60] [60-120] [120-].
-        rc &= " """ & mInFile & """ [-" & CFmt(Duration) & "]"
+        SplitCmd &= " """ & mInFile & """ [-" & CFmt(Duration) & "]"
         For I = 1 To (N - 2)
-            rc &= " [" & CFmt(Duration * I) & cNumDelimiter & CFmt(Duration * (I + 1)) & "]"
+            SplitCmd &= " [" & CFmt(Duration * I) & cNumDelimiter & CFmt(Duration * (I + 1)) & "]"
         Next
         ' A single piece is the first range alone.
         If N > 1 Then
-            rc &= " [" & CFmt(Duration * (N - 1)) & cNumDelimiter & "]"
+            SplitCmd &= " [" & CFmt(Duration * (N - 1)) & cNumDelimiter & "]"
         End If
 
         If mIsAudio Then
             SafeHarborMsg()
         End If
-        RunConverter(rc)
+        RunConverter(SplitCmd)
 
         'N Files are created from the split
         Return (FileCount(Filename) >= N)

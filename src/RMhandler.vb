@@ -94,15 +94,15 @@ Public Class RMhandler
     ''' line when JoinAtEnd, then runs the batch.
     ''' </summary>
     Private Sub CreatePieces(ByVal JoinAtEnd As Boolean)
-        Dim str As StreamWriter
+        Dim BatchFile As StreamWriter
         Dim I As Integer
-        Dim HomeSegment() As String
+        Dim PieceFiles() As String
 
         'Will name the segments Film000.rm, Film001.rm and so on
-        ReDim HomeSegment(mSegments.Length - 1)
+        ReDim PieceFiles(mSegments.Length - 1)
         Dim seg As Segment 'Used to traverse mSegments
         Dim Filename As String
-        Dim rc As String
+        Dim JoinCmd As String
         If JoinAtEnd Then
             ' When joining, the pieces go to the temp folder under a fixed prefix and are
             ' merged into mOutFile.
@@ -115,13 +115,13 @@ Public Class RMhandler
         'cmd file
         Try
             ' False overwrites any batch file left by an earlier run.
-            str = New StreamWriter(mCutterPath & "MovicaCmd@@@.cmd", False)
+            BatchFile = New StreamWriter(mCutterPath & "MovicaCmd@@@.cmd", False)
 
             For Each seg In mSegments
-                HomeSegment(I) = Filename & CStr(I).PadLeft(3, "0"c) & ".rm"
-                str.WriteLine("""" & mCutterPath & mConverter & """ " &
+                PieceFiles(I) = Filename & CStr(I).PadLeft(3, "0"c) & ".rm"
+                BatchFile.WriteLine("""" & mCutterPath & mConverter & """ " &
                         "-i """ & mInFile & """ " &
-                        "-o """ & HomeSegment(I) & """ " &
+                        "-o """ & PieceFiles(I) & """ " &
                         "-s " & CFmt(seg.Start, True) & " " &
                         "-e " & CFmt(seg.Finish, True)
                     )
@@ -129,21 +129,21 @@ Public Class RMhandler
             Next
 
             If JoinAtEnd Then
-                rc = """" & mCutterPath & mConverter & """"
-                For I = 0 To UBound(HomeSegment)
-                    rc &= " -i """ & HomeSegment(I) & """ "
+                JoinCmd = """" & mCutterPath & mConverter & """"
+                For I = 0 To UBound(PieceFiles)
+                    JoinCmd &= " -i """ & PieceFiles(I) & """ "
                 Next
-                rc &= " -o """ & mOutFile & """"
-                str.WriteLine(rc)
+                JoinCmd &= " -o """ & mOutFile & """"
+                BatchFile.WriteLine(JoinCmd)
             End If
-            str.Close()
+            BatchFile.Close()
         Catch exc As Exception
             MsgBox("Error in creating the job file" & vbCrLf & exc.Message)
             Exit Sub
         Finally
             ' StreamWriter allows Close to be called again, so this also closes the file when
             ' writing failed.
-            If str IsNot Nothing Then str.Close()
+            If BatchFile IsNot Nothing Then BatchFile.Close()
         End Try
 
         'Run it as a batch process 

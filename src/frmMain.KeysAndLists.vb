@@ -194,9 +194,9 @@ Partial Public Class frmMain
                     lvPositions.Items.Clear()
 
                     ' Stupid fricken place to be doing this sort of data format!
-                    Dim kue As New _WMPOCXEvents_KeyUpEvent(Keys.Home, 0)
+                    Dim HomePress As New _WMPOCXEvents_KeyUpEvent(Keys.Home, 0)
 
-                    mPlayer_KeyUpEvent(mPlayer, kue)
+                    mPlayer_KeyUpEvent(mPlayer, HomePress)
 
                     ' The start mark set for a new file is no change of the user's.
                     mSelsDirty = False
@@ -362,13 +362,13 @@ Partial Public Class frmMain
 
     Private Sub Player_MediaError(ByVal sender As Object, ByVal e As AxWMPLib._WMPOCXEvents_MediaErrorEvent) Handles mPlayer.MediaError
 
-        Dim pObject As WMPLib.IWMPMedia2 = CType(e.pMediaObject, WMPLib.IWMPMedia2)
+        Dim FailedMedia As WMPLib.IWMPMedia2 = CType(e.pMediaObject, WMPLib.IWMPMedia2)
 
-        Dim Err As IWMPErrorItem = pObject.Error
+        Dim Err As IWMPErrorItem = FailedMedia.Error
         Dim ErrStrng As String = Err.errorDescription
 
         ' The error code is shown in hex, for example 255 as "FF".
-        Dim fullError As String = "Error " & Err.errorCode.ToString("X") & " in " & pObject.sourceURL & ControlChars.CrLf & ErrStrng
+        Dim fullError As String = "Error " & Err.errorCode.ToString("X") & " in " & FailedMedia.sourceURL & ControlChars.CrLf & ErrStrng
 
 		MessageBox.Show(fullError, "Player Error")
 
@@ -439,7 +439,7 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub ToolBar1_ButtonClick(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolBarButtonClickEventArgs)
+    Private Sub tbJoin_ButtonClick(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolBarButtonClickEventArgs)
 
         Dim btnTag As String = CType(e.Button.Tag, String)
 
@@ -639,17 +639,17 @@ Partial Public Class frmMain
 
     Private Sub OpenFilesForJoining()
 
-        Dim sts As String
+        Dim Patterns As String
 
         With dlgOpenFile
 
-            sts = mStdToolMgr.ValidExtenstions(True)
+            Patterns = mStdToolMgr.ValidExtenstions(True)
 
             ' Turns a list like ".avi|.mpg" into "*.avi;*.mpg" for a single filter entry.
-            sts = Microsoft.VisualBasic.Replace(sts, ".", "*.")
-            sts = Microsoft.VisualBasic.Replace(sts, "|", ";")
+            Patterns = Microsoft.VisualBasic.Replace(Patterns, ".", "*.")
+            Patterns = Microsoft.VisualBasic.Replace(Patterns, "|", ";")
 
-            .Filter = "Supported Media Files" & "|" & sts
+            .Filter = "Supported Media Files" & "|" & Patterns
 
             .Multiselect = True
 
@@ -752,7 +752,7 @@ Partial Public Class frmMain
 
         Dim dir As System.IO.DirectoryInfo = fi.Directory
 
-        Dim NumPos As Integer
+        Dim CharCode As Integer
 
         Dim baseName As String = fi.Name
 
@@ -767,11 +767,11 @@ Partial Public Class frmMain
         ' kept whole.
         For c = baseName.Length - 1 To 0 Step -1
 
-            NumPos = Asc(baseName.Chars(c))
+            CharCode = Asc(baseName.Chars(c))
 
-            If NumPos < 58 AndAlso NumPos > 47 Then IsDigit = True
+            If CharCode < 58 AndAlso CharCode > 47 Then IsDigit = True
 
-            If IsDigit AndAlso (NumPos > 57 Or NumPos < 48) Then
+            If IsDigit AndAlso (CharCode > 57 Or CharCode < 48) Then
 
                 baseName = baseName.Remove(c, baseName.Length - c)
                 Exit For
@@ -1008,11 +1008,11 @@ Partial Public Class frmMain
         With lvControl
 
             Dim LastOne As Integer, CurSel As Integer
-            Dim Tobe As Integer = .SelectedIndices.Count
+            Dim SelCount As Integer = .SelectedIndices.Count
 
             If .SelectedIndices.Contains(0) Then Exit Sub
 
-            LastOne = .SelectedIndices(Tobe - 1) + 1
+            LastOne = .SelectedIndices(SelCount - 1) + 1
 
             Dim i As Integer
 
@@ -1055,7 +1055,7 @@ Partial Public Class frmMain
         With lvControl
 
             Dim LastOne As Integer, CurSel As Integer
-            Dim Tobe As Integer = .SelectedIndices.Count
+            Dim SelCount As Integer = .SelectedIndices.Count
 
             If .SelectedIndices.Contains(.Items.Count - 1) Then Exit Sub
 
@@ -1065,7 +1065,7 @@ Partial Public Class frmMain
 
             For i = 0 To .SelectedIndices.Count - 1
 
-                If i < Tobe - 1 Then
+                If i < SelCount - 1 Then
 
                     CurSel = .SelectedIndices(i + 1)
 

@@ -634,14 +634,14 @@ Partial Public Class frmMain
 			TheMask.Segments.Add(aSegs(Seg))
 		Next
 
-        Dim IsWriter As FileStream
-        Dim sXML As XmlSerializer
+        Dim MaskStream As FileStream
+        Dim Serializer As XmlSerializer
         Try
-            IsWriter = New FileStream(OutFile, FileMode.Create)
-            sXML = New XmlSerializer(GetType(MediaMask))
-            MaskWriter = New XmlTextWriter(IsWriter, Encoding.UTF8)
+            MaskStream = New FileStream(OutFile, FileMode.Create)
+            Serializer = New XmlSerializer(GetType(MediaMask))
+            MaskWriter = New XmlTextWriter(MaskStream, Encoding.UTF8)
             MaskWriter.Formatting = Formatting.Indented
-            sXML.Serialize(MaskWriter, TheMask)
+            Serializer.Serialize(MaskWriter, TheMask)
 
             UpdateTitle(InFileObj.Name, mHandler.StripPath(mHandler.StripExtension(OutFile)))
             mSelsDirty = False
@@ -654,23 +654,23 @@ Partial Public Class frmMain
 	End Sub
 
 	Public Sub LoadMask(ByVal File2Open As String)
-        Dim sXML As New XmlSerializer(GetType(MediaMask))
-        Dim IsReader As FileStream = Nothing
+        Dim Serializer As New XmlSerializer(GetType(MediaMask))
+        Dim MaskStream As FileStream = Nothing
         Dim TheMask As MediaMask
         Try
             Dim InFileObj As New FileInfo(File2Open)
-            IsReader = New FileStream(File2Open, FileMode.Open)
+            MaskStream = New FileStream(File2Open, FileMode.Open)
             Dim ReaderSettings As New XmlReaderSettings
             ' With DTDs prohibited and no resolver, the clip file cannot make the reader expand a
             ' DTD or fetch external entities.
             ReaderSettings.DtdProcessing = DtdProcessing.Prohibit
             ReaderSettings.XmlResolver = Nothing
-            TheMask = CType(sXML.Deserialize(XmlReader.Create(IsReader, ReaderSettings)), MediaMask)
+            TheMask = CType(Serializer.Deserialize(XmlReader.Create(MaskStream, ReaderSettings)), MediaMask)
         Catch ex As Exception
             MsgBox("Error in reading the MoviClip")
             Exit Sub
         Finally
-            If IsReader IsNot Nothing Then IsReader.Close()
+            If MaskStream IsNot Nothing Then MaskStream.Close()
         End Try
 
 		statMain.Text = Main.mTranslator.LangText(52)

@@ -50,7 +50,7 @@ Partial Public Class frmMain
         AddHandler radTime.CheckedChanged, AddressOf radTime_CheckedChanged
         AddHandler radPieces.CheckedChanged, AddressOf radTime_CheckedChanged
         AddHandler radSize.CheckedChanged, AddressOf radTime_CheckedChanged
-        AddHandler tbJoin.ButtonClick, AddressOf ToolBar1_ButtonClick
+        AddHandler tbJoin.ButtonClick, AddressOf tbJoin_ButtonClick
         AddHandler tbTrace.ButtonClick, AddressOf tbTrace_ButtonClick
     End Sub
 

@@ -305,8 +305,8 @@ Public Class ucMPcontrols
             Timer.Enabled = False
 
         Else
-            Dim lsngSec As Double = e.X * mPlayer.currentMedia.duration / lplayPos.Width
-            RaiseEvent SliderMoved(lsngSec)
+            Dim lnSec As Double = e.X * mPlayer.currentMedia.duration / lplayPos.Width
+            RaiseEvent SliderMoved(lnSec)
         End If
 
     End Sub
@@ -321,12 +321,12 @@ Public Class ucMPcontrols
             mSliderSrt = mSliderPos
             ' The +3 undoes the -3 in DrawSlider. Width 300 and duration 60 s: slider at 147 gives
             ' (147 + 3) * 60 / 300 = 30 s.
-            Dim lsngSec As Double = (mSliderSrt + 3) * mPlayer.currentMedia.duration / lplayPos.Width
+            Dim lnSec As Double = (mSliderSrt + 3) * mPlayer.currentMedia.duration / lplayPos.Width
 
             If mPlayer.playState = WMPLib.WMPPlayState.wmppsPlaying Then
                 Timer.Enabled = True
             End If
-            RaiseEvent SliderMoved(lsngSec)
+            RaiseEvent SliderMoved(lnSec)
 
         ElseIf mPlayer.playState = WMPLib.WMPPlayState.wmppsPlaying Then
             Timer.Enabled = True

@@ -94,11 +94,11 @@ Public Class ucSlider
 
 
     Private Sub CalculateValues()
-        Dim dblTemp As Double
+        Dim dblCentre As Double
         ' Value comes from the thumb centre along the bar: bar 138 wide at Left 3, 6-pixel
         ' thumb at Left 66, range 0 to 100 gives 66 / 138 * 100, about 47.8.
-        dblTemp = picSlider.Left + picSlider.Width / 2 - grpBar.Left
-        mValue = (dblTemp / grpBar.Width) * (mMax - mMin) + mMin
+        dblCentre = picSlider.Left + picSlider.Width / 2 - grpBar.Left
+        mValue = (dblCentre / grpBar.Width) * (mMax - mMin) + mMin
         ' Pins the ends of the track to exactly Minimum and Maximum.
         If picSlider.Left = 0 Then mValue = mMin
         If mValue > mMax Then mValue = mMax
@@ -115,11 +115,11 @@ Public Class ucSlider
 
     End Sub
 
-    Private Sub DoubleSlider_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
+    Private Sub ucSlider_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
         PositionSliders()
     End Sub
 
-    Private Sub pic_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles picSlider.MouseUp
+    Private Sub picSlider_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles picSlider.MouseUp
         RaiseEvent MouseUp(Me, e)
     End Sub
 End Class
