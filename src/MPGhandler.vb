@@ -223,7 +223,7 @@ Public Class MPGhandler
 
             Cmd = "-s -f -b """ & AddDefaultPathIfNeeded(StripExtension(mOutFile)) & """ """ & mInFile & """ {"
 
-            'Pieces = the number of pieces that jMPGtool should yield
+            'Pieces = the number of pieces that mpgtx should yield
             Pieces = CInt(Fix(fileSize / Size))
             For I = 1 To (Pieces - 1)
                 Cmd = Cmd & Trim(CStr(I * Size)) & "k" & cNumDelimiter
