@@ -15,17 +15,13 @@ Public Class FLVhandler
         MyBase.New(Parent, InputFile, False)
 
         mConverter = "MovicaCmd@@@.cmd"
-        Try
-            ' Construction throws when no keyframe list can be built, so every handler created
-            ' has mKeyFrames set and passed to the player controls.
-            If Not ShowInfo(mInFile, True) Then
-                Throw New Exception("Keyframe list is empty. Editing will not be possible")
-            Else
-                mParent.MPcontrols.KeyFrames = mKeyFrames
-            End If
-        Catch ex As Exception
-            Throw ex
-        End Try
+        ' Construction throws when no keyframe list can be built, so every handler created
+        ' has mKeyFrames set and passed to the player controls.
+        If Not ShowInfo(mInFile, True) Then
+            Throw New Exception("Keyframe list is empty. Editing will not be possible")
+        Else
+            mParent.MPcontrols.KeyFrames = mKeyFrames
+        End If
 
     End Sub
 

@@ -9,13 +9,6 @@ Imports AxWMPLib
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
-#Region " Windows Form Designer generated code "
-
-#End Region
-
-	' These are in seconds.
-
-
 	' Cheater keyboard shortcuts for now
 
     Private Sub frmMain_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyUp
@@ -365,10 +358,9 @@ Partial Public Class frmMain
         Dim FailedMedia As WMPLib.IWMPMedia2 = CType(e.pMediaObject, WMPLib.IWMPMedia2)
 
         Dim Err As IWMPErrorItem = FailedMedia.Error
-        Dim ErrStrng As String = Err.errorDescription
 
         ' The error code is shown in hex, for example 255 as "FF".
-        Dim fullError As String = "Error " & Err.errorCode.ToString("X") & " in " & FailedMedia.sourceURL & ControlChars.CrLf & ErrStrng
+        Dim fullError As String = "Error " & Err.errorCode.ToString("X") & " in " & FailedMedia.sourceURL & ControlChars.CrLf & Err.errorDescription
 
 		MessageBox.Show(fullError, "Player Error")
 

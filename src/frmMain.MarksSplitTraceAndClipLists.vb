@@ -19,40 +19,38 @@ Partial Public Class frmMain
 		Timer.Enabled = False
 
 		Try
-            With mPlayer
-				' The extension alone picks the handler. MP3 and WMA reuse the MPEG and ASF
-				' handlers with the audio flag set.
-				Select Case LCase(Extension)
-					Case ".mpg", ".mpeg"
-                        mHandler = New MPGhandler(Me, mInFile, False)
-						mIsAudio = False
-					Case ".wmv", ".asf"
-                        mHandler = New ASFhandler(Me, mInFile, False)
-						mIsAudio = False
-					Case ".avi"
-                        mHandler = New AVIhandler(Me, mInFile)
-						mIsAudio = False
-					Case ".rm"
-						mHandler = New RMhandler(Me, mInFile)
-						mIsAudio = False
-					Case ".flv"
-						mHandler = New FLVhandler(Me, mInFile)
-						mIsAudio = False
-					Case ".mp3"
-                        mHandler = New MPGhandler(Me, mInFile, True)
-						mIsAudio = True
-					Case ".wma"
-                        mHandler = New ASFhandler(Me, mInFile, True)
-						mIsAudio = True
-					Case Else
-						MsgBox("Filetype not supported: " & Extension)
-						mPlayer.URL = ""
-						mHandler = Nothing
-						SwitchVisual(True)
-						Return False
-				End Select
+			' The extension alone picks the handler. MP3 and WMA reuse the MPEG and ASF
+			' handlers with the audio flag set.
+			Select Case LCase(Extension)
+				Case ".mpg", ".mpeg"
+                    mHandler = New MPGhandler(Me, mInFile, False)
+					mIsAudio = False
+				Case ".wmv", ".asf"
+                    mHandler = New ASFhandler(Me, mInFile, False)
+					mIsAudio = False
+				Case ".avi"
+                    mHandler = New AVIhandler(Me, mInFile)
+					mIsAudio = False
+				Case ".rm"
+					mHandler = New RMhandler(Me, mInFile)
+					mIsAudio = False
+				Case ".flv"
+					mHandler = New FLVhandler(Me, mInFile)
+					mIsAudio = False
+				Case ".mp3"
+                    mHandler = New MPGhandler(Me, mInFile, True)
+					mIsAudio = True
+				Case ".wma"
+                    mHandler = New ASFhandler(Me, mInFile, True)
+					mIsAudio = True
+				Case Else
+					MsgBox("Filetype not supported: " & Extension)
+					mPlayer.URL = ""
+					mHandler = Nothing
+					SwitchVisual(True)
+					Return False
+			End Select
 
-			End With
 		Catch ex As Exception
 			MsgBox(ex.Message)
 			mPlayer.URL = ""
