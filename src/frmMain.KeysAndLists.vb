@@ -176,9 +176,9 @@ Partial Public Class frmMain
 
                 Waiting(False)
 
-                ' Empties the copy buffer on each new file. A Nothing in mItems(0) is what
+                ' Empties the copy buffer on each new file. A Nothing in mCopiedRows(0) is what
                 ' SegMenu_Popup and PasteSelected read as "nothing copied".
-                ReDim mItems(0)
+                ReDim mCopiedRows(0)
 
                 MPcontrols.SetToolbarMode(True)
 
@@ -778,7 +778,7 @@ Partial Public Class frmMain
         ' results come back in GetFiles order and are not sorted here.
         Dim findFiles() As IO.FileInfo = dir.GetFiles(baseName & "*")
 
-        Dim ext As MediaTypes.Format = mTypes.FindFormat(fi.Extension)
+        Dim FileFormat As MediaTypes.Format = mTypes.FindFormat(fi.Extension)
 
         Dim SimCtr As Integer
 
@@ -792,7 +792,7 @@ Partial Public Class frmMain
 
                 If file.FullName <> Filename Then
 
-                    If mTypes.ExtSupported(ext, file.Extension) Then
+                    If mTypes.ExtSupported(FileFormat, file.Extension) Then
 
                         sims(SimCtr) = file.FullName
 
@@ -1145,7 +1145,7 @@ Partial Public Class frmMain
                                          ByVal e As System.EventArgs)
 
         ' Paste is enabled only when something has been copied since the file opened.
-        If Me.mItems(0) Is Nothing Then
+        If Me.mCopiedRows(0) Is Nothing Then
             MenuItem11.Enabled = False
         Else
             MenuItem11.Enabled = True
@@ -1195,19 +1195,19 @@ Partial Public Class frmMain
 
     ''' <summary>
     ''' Stores references to the selected rows, not copies. Edits made to a copied row before
-    ''' pasting show up in the paste. Callers must ensure at least one row is selected, or mItems
-    ''' becomes empty and mItems(0) fails.
+    ''' pasting show up in the paste. Callers must ensure at least one row is selected, or mCopiedRows
+    ''' becomes empty and mCopiedRows(0) fails.
     ''' </summary>
     Private Sub CopySelected()
 
         With lvPositions
 
-            ReDim mItems(.SelectedItems.Count - 1)
+            ReDim mCopiedRows(.SelectedItems.Count - 1)
 
             Dim i As Integer
 
             For i = 0 To .SelectedItems.Count - 1
-                mItems(i) = .SelectedItems(i)
+                mCopiedRows(i) = .SelectedItems(i)
             Next
 
         End With
@@ -1222,7 +1222,7 @@ Partial Public Class frmMain
     ''' again, so pasting twice gives independent rows.
     ''' </summary>
     Private Sub PasteSelected()
-        If mItems(0) Is Nothing Then Exit Sub
+        If mCopiedRows(0) Is Nothing Then Exit Sub
 
         With lvPositions
 
@@ -1240,9 +1240,9 @@ Partial Public Class frmMain
 
             Dim item As ListViewItem
 
-            For i As Integer = 1 To mItems.Length
+            For i As Integer = 1 To mCopiedRows.Length
 
-                item = mItems(i - 1)
+                item = mCopiedRows(i - 1)
 
                 .Items.Insert((ThisOne + i), CType(item.Clone, ListViewItem))
 

@@ -215,9 +215,9 @@ Partial Public Class frmMain
     Private mSelStop As Double
     Private mOneSidedSelection As Boolean
     ''' <summary>
-    ''' The array is empty until it is filled from lvFiles.
+    ''' Nothing until a file opens; CopySelected fills it.
     ''' </summary>
-    Private mItems() As ListViewItem    'List of items selected in lvFiles.
+    Private mCopiedRows() As ListViewItem    'Rows copied from lvPositions.
     Private mTypes As New MediaTypes    'List of supported media extensions
     Private mFFwd As Boolean            'set if fast forward.
     Private mFRev As Boolean            'set if fast reverse.
@@ -238,7 +238,7 @@ Partial Public Class frmMain
     ''' <summary>
     ''' An upper bound of 0 gives this array exactly one slot.
     ''' </summary>
-    Private mnuArr(0) As MenuItem       'Temp. var. used to add menu items
+    Private mnuRecent(0) As MenuItem       'Temp. var. used to add menu items
     Private mSelsDirty As Boolean       'set when initial selections changed but files not yet forced
     ''' <summary>
     ''' This is Nothing until a waveform has been built for the current audio file.
@@ -748,18 +748,18 @@ Partial Public Class frmMain
     ''' Lists the recent files between the File menu's two separators.
     ''' </summary>
     Private Sub MenuItem1_Popup(ByVal sender As Object, ByVal e As EventArgs) Handles MenuItem1.Popup
-        For Each Item As MenuItem In mnuArr
+        For Each Item As MenuItem In mnuRecent
             If Item IsNot Nothing Then MenuItem1.MenuItems.Remove(Item)
         Next
-        ReDim mnuArr(mRecent.Count - 1)
+        ReDim mnuRecent(mRecent.Count - 1)
         For i As Integer = 0 To mRecent.Count - 1
-            mnuArr(i) = New MenuItem((i + 1) & " " & mRecent(i), AddressOf RecentFile_Click)
-            MenuItem1.MenuItems.Add(MenuItem14.Index, mnuArr(i))
+            mnuRecent(i) = New MenuItem((i + 1) & " " & mRecent(i), AddressOf RecentFile_Click)
+            MenuItem1.MenuItems.Add(MenuItem14.Index, mnuRecent(i))
         Next
     End Sub
 
     Private Sub RecentFile_Click(ByVal sender As Object, ByVal e As EventArgs)
-        OpenMediaOrClip(mRecent(Array.IndexOf(mnuArr, sender)))
+        OpenMediaOrClip(mRecent(Array.IndexOf(mnuRecent, sender)))
     End Sub
 
     Private Sub chkKeepMRU_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chkKeepMRU.CheckedChanged
