@@ -58,12 +58,10 @@ Public MustInherit Class AbstractToolMgr
     End Property
 
     Private Sub FromXML(ByVal Node As XmlNode)
-        Dim NewSpecXml As XmlNode
         Dim NewTool As ToolSpec
 
         For Each TempNode As XmlNode In Node.SelectNodes("Tool")
-            NewSpecXml = TempNode
-            With NewSpecXml
+            With TempNode
                 NewTool = New ToolSpec
                 NewTool.DisplayName = .SelectSingleNode("DisplayName").InnerText
                 NewTool.Desc = .SelectSingleNode("Desc").InnerText
