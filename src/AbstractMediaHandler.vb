@@ -255,13 +255,13 @@ Public MustInherit Class AbstractMediaHandler
         PSI.RedirectStandardOutput = True
 
         Try
-            Dim Converter As New System.Diagnostics.Process
-            Converter.StartInfo = PSI
-            Converter.Start()
+            Dim ConverterProcess As New System.Diagnostics.Process
+            ConverterProcess.StartInfo = PSI
+            ConverterProcess.Start()
             ' Standard output is read to the end before WaitForExit, so a full pipe buffer cannot
             ' block both processes.
-            ReturnOutput = Converter.StandardOutput.ReadToEnd
-            Converter.WaitForExit()
+            ReturnOutput = ConverterProcess.StandardOutput.ReadToEnd
+            ConverterProcess.WaitForExit()
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
